@@ -308,7 +308,7 @@ err0:
     End Sub
 
 
-    Private Sub lv11_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lv11.SelectedIndexChanged
+    Private Sub lv11_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemListView.SelectedIndexChanged
 
     End Sub
 

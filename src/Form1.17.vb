@@ -247,7 +247,7 @@ err11:
         Do
             ' The search is case-sensitive. InStr is 1-based and SelectionStart is 0-based, hence
             ' j - 1. Searching resumes after each match, so overlapping matches are not marked.
-            j = InStr(i, textbox1.Text, ss)
+            j = InStr(CInt(i), textbox1.Text, ss)
             If j > 0 Then
                 textbox1.SelectionStart = j - 1
                 textbox1.SelectionLength = ss.Length

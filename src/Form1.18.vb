@@ -272,9 +272,9 @@ ex1:
             End If
             ap1 = New PointLatLng(dec_(d1(0)), dec_(d1(1)))
             If UBound(d1) > 5 Then
-                s1 = Application.StartupPath & "\system\imgs\" & ia1 & ".png"
+                s1 = Application.StartupPath & "/system/imgs/" & ia1 & ".png"
             Else
-                s1 = Application.StartupPath & "\system\imgs\pp" & ptyp & ".png"
+                s1 = Application.StartupPath & "/system/imgs/pp" & ptyp & ".png"
             End If
 
             Dim im As Image = Image.FromFile(s1)
@@ -324,7 +324,7 @@ ex1:
                 If spl <> "" Then
                     Dim Overlay1 As GMapOverlay = New GMapOverlay("markers")
                     GMapControl1.Overlays.Add(Overlay1)
-                    Dim bm As New Bitmap(Application.StartupPath & "\system\imgs\lgs\" & spl)
+                    Dim bm As New Bitmap(Application.StartupPath & "/system/imgs/lgs/" & spl)
                     Dim Marker1 As GMarkerGoogle = New GMarkerGoogle(ap1, bm)
                     ' For a 48x48 canvas this is (10, -12), putting the logo up and to the right
                     ' of the plane.
@@ -335,7 +335,7 @@ ex1:
             If UBound(d1) > 4 And CheckBox1.Checked = True Then
                 Dim gTextMarker As GMapOverlay = New GMapOverlay("markerst")
                 GMapControl1.Overlays.Add(gTextMarker)
-                Dim textMarker As GMapTextMarker = New GMapTextMarker(ap1, d1(5))
+                Dim textMarker As GMapMarkerText = New GMapMarkerText(ap1, d1(5))
                 textMarker.Offset = New Point(10, 20)
                 gTextMarker.Markers.Add(textMarker)
                 GMapControl1.Refresh()
@@ -348,7 +348,7 @@ ex1:
     Public Sub ShowNoPhoto()
         Try
             Dim nx As String
-            nx = Application.StartupPath & "\system\imgs\clr.jpg"
+            nx = Application.StartupPath & "/system/imgs/clr.jpg"
             _backgroundBitmap = New Bitmap(PictureBox5.Width, PictureBox5.Height)
             PictureBox5.SizeMode = PictureBoxSizeMode.Zoom
             PictureBox5.Image = Image.FromFile(nx)
@@ -430,7 +430,7 @@ ex_:
             get_iata_name = s1
             Exit Function
         End If
-        i3 = InStr(i + 1, airports_dat, "#")
+        i3 = InStr(CInt(i + 1), airports_dat, "#")
         ' i3 - i - 1 characters is the text between the two "#" marks; without a closing "#" the
         ' result is Nothing.
         If i3 > 0 Then s3 = Mid(airports_dat, i + 1, Math.Abs(i - i3) - 1) Else Exit Function

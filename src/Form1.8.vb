@@ -601,7 +601,7 @@ eek:
         pth = ListBox5.Items(aa)
 
         fle = pth_sim & "\" & pth
-        pth = _appDataPath & "\mps\" & pth
+        pth = _appDataPath & "/mps/" & pth
         Try
 
             client = New WebClient()

@@ -1,0 +1,32 @@
+''' <summary>
+''' Starts the program's own Form1 (its default instance, as the program's code refers to it) in a
+''' settings folder of the test's own, and closes each message box it shows, keeping the text.
+''' </summary>
+Public Module Host
+    Public Messages As New List(Of String)
+    Public ReadOnly Data As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
+    Private WithEvents closer As Timer
+
+    Public Function Start(Optional settings As String = Nothing) As Form1
+        Messages.Clear()
+        Dim dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS")
+        Directory.CreateDirectory(dat)
+        If settings Is Nothing Then File.Delete(dat & "/taltarex.dat") Else File.WriteAllText(dat & "/taltarex.dat", settings)
+        closer = New Timer With {.Interval = 100}
+        closer.Start()
+        My.MyProject.Forms.Form1 = Nothing
+        Dim f As Form1 = My.MyProject.Forms.Form1
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Sub closer_Tick(sender As Object, e As EventArgs) Handles closer.Tick
+        For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If fm.GetType.Name = "MessageBoxForm" Then
+                Messages.Add(fm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm))
+                fm.Close()
+            End If
+        Next
+    End Sub
+End Module
