@@ -71,13 +71,13 @@ Partial Public Class Form1
             CreateFolder(pth)
             Application.DoEvents()
         End If
-        pth = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\AppData\Roaming\altelin"
+        pth = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "/AppData/Roaming/altelin"
         RouteChartBitmap = New Bitmap(PictureBox2.Width, PictureBox2.Height)
         BarChartBitmap = New Bitmap(PictureBox3.Width, PictureBox3.Height)
         LegendBitmap = New Bitmap(PictureBox4.Width, PictureBox4.Height)
         SecondaryChartBitmap = New Bitmap(PictureBox1.Width, PictureBox1.Height)
 
-        pth = pth & "\BLS"
+        pth = pth & "/BLS"
         _appDataPath = pth
         ' Doubled backslashes are collapsed to one, so later paths built on this folder stay well
         ' formed.

@@ -125,7 +125,7 @@ Module Server
             Dim lat = Double.Parse(f(1), Inv), lon = Double.Parse(f(2), Inv)
             If lat > v(0) OrElse lat < v(1) OrElse lon < v(2) OrElse lon > v(3) Then Continue For
             Dim d As Double
-            sb.Append(",""" & f(0) & """:[" & String.Join(",", f.Select(Function(x) If(Double.TryParse(x, Globalization.NumberStyles.Float, Inv, d), x, """" & x & """"))) & "]")
+            sb.Append(",""" & f(0) & """:[" & String.Join(",", f.Select(Function(x) If(Double.TryParse(x, Globalization.NumberStyles.Number, Inv, d), x, """" & x & """"))) & "]")
             n += 1
         Next
         Return sb.Append(",""total"":" & n & "}").ToString()
