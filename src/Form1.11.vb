@@ -316,7 +316,7 @@ err0:
         e.Graphics.DrawImage(_backgroundBitmap, 0, 0)
     End Sub
 
-    Private Sub Button6_Click(sender As Object, e As EventArgs)
+    Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click
         If curf = "" Then Exit Sub
         Label24.Text = "Departure"
         Label26.Visible = False

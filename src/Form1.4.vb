@@ -24,6 +24,21 @@ Partial Public Class Form1
 
     End Sub
 
+    Private Sub ToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem3.Click
+        ' PrintPage prints the lines of txt from printline on, one ATC row a line.
+        txt = ""
+        For Each li As ListViewItem In AtisList.Items
+            For i As Integer = 0 To li.SubItems.Count - 1
+                txt &= li.SubItems(i).Text
+                If i < li.SubItems.Count - 1 Then txt &= vbTab
+            Next
+            txt &= vbCrLf
+        Next
+        printline = 0
+        PrintDialog1.Document = PrintDocument1
+        If PrintDialog1.ShowDialog() = DialogResult.OK Then PrintDocument1.Print()
+    End Sub
+
     Private Sub PrintDocument1_PrintPage(ByVal sender As System.Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PrintDocument1.PrintPage
         Dim startX As Integer = e.MarginBounds.Left
         Dim startY As Integer = e.MarginBounds.Top

@@ -64,6 +64,16 @@ Partial Public Class Form1
 
     End Sub
 
+    Private Sub Label19_MouseMove(sender As Object, e As MouseEventArgs) Handles Label19.MouseMove
+        Label19.Cursor = Cursors.Hand
+    End Sub
+
+    Private Sub PictureBox2_Click(sender As Object, e As EventArgs) Handles PictureBox2.Click
+        ' The map tab holds the large profile chart.
+        tabs = 11
+        TabControl1.SelectedIndex = 11
+    End Sub
+
     Private Sub ToolStripMenuItem2_Click_2(sender As Object, e As EventArgs) Handles ToolStripMenuItem2.Click
         ' archive log
 

@@ -1006,13 +1006,13 @@ Partial Class Form1
         '
         'TextBox4
         '
-        Me.TextBox4.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.TextBox4.Location = New System.Drawing.Point(0, 655)
+        Me.TextBox4.Dock = System.Windows.Forms.DockStyle.Bottom
+        Me.TextBox4.Location = New System.Drawing.Point(0, 658)
         Me.TextBox4.Multiline = True
         Me.TextBox4.Name = "TextBox4"
         Me.TextBox4.ReadOnly = True
         Me.TextBox4.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.TextBox4.Size = New System.Drawing.Size(1148, 40)
+        Me.TextBox4.Size = New System.Drawing.Size(1168, 40)
         Me.TextBox4.TabIndex = 2
         '
         'ItemListView
