@@ -1234,6 +1234,7 @@ Partial Class Form1
         '
         'TextBox7
         '
+        Me.TextBox7.HideSelection = False
         Me.TextBox7.Font = New System.Drawing.Font("Courier New", 8.25!)
         Me.TextBox7.Location = New System.Drawing.Point(720, 35)
         Me.TextBox7.Multiline = True
@@ -1707,6 +1708,4 @@ Partial Class Form1
     Friend WithEvents Copy As ToolStripMenuItem
     Friend WithEvents TabPage4 As TabPage
     Friend WithEvents Button3 As Button
-    ' lv11 is only named in an empty Handles clause; nothing creates it.
-    Friend WithEvents lv11 As ListView
 End Class
