@@ -537,7 +537,7 @@ L0:
     Private Sub TextBox2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox2.KeyPress
         Try
 
-            If Asc(e.KeyChar.ToString) = 13 Then search_lv1(tabs)
+            If Asc(e.KeyChar.ToString) = 13 Then Button5.PerformClick()
         Catch
 
         End Try

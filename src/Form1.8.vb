@@ -254,7 +254,7 @@ eek:
         Select Case tabs
             Case 1
                 ty = 1
-                cn = 4
+                cn = 6
             Case 33
                 cn = 4
                 co = ContactList
@@ -287,8 +287,8 @@ eek:
                 SetCursorWait()
                 For Each item As ListViewItem In .Items
                     bls = False
-                    ' Runs once, so only column cn is reset, to the background of the current tab.
-                    For sy = cn To cn
+                    ' Resets the searched columns, from cn on, to the background of the current tab.
+                    For sy = cn To co.Columns.Count - 1
                         If tabs < 2 Then
                             item.SubItems(sy).BackColor = Color.FromArgb(49, 51, 56)
                         Else
