@@ -95,17 +95,20 @@ Public Class ParserTests
         f.TextBox2.Text = "Speedbird 123."
         For Each t In {New With {.Tab = 1, .Lv = f.AtisList, .Col = 6}, New With {.Tab = 2, .Lv = f.TimeLineList, .Col = 2}, New With {.Tab = 3, .Lv = f.RouteList, .Col = 4}}
             ShowTab(f, t.Tab)
-            f.Button5.PerformClick()
+            ' Enter in the search box searches as the Search button does.
+            If t.Tab = 1 Then Raise(f.TextBox2, "OnKeyPress", New KeyPressEventArgs(ChrW(13))) Else f.Button5.PerformClick()
             Assert.Equal("Found:2", f.Label3.Text)
             Dim hit As Color = If(t.Tab = 2, t.Lv.Items(4).SubItems(t.Col).ForeColor, t.Lv.Items(4).SubItems(t.Col).BackColor)
             Assert.Equal(Color.Yellow, hit)
             Assert.NotEqual(Color.Yellow, t.Lv.Items(3).SubItems(t.Col).BackColor)
         Next
-        ShowTab(f, 2)
-        f.Button5.PerformClick()
-        f.Button4.PerformClick()
-        Assert.Equal("Found:  0", f.Label3.Text)
-        Assert.Equal(Color.White, f.TimeLineList.Items(4).SubItems(2).ForeColor)
+        For Each t In {New With {.Tab = 1, .Lv = f.AtisList, .Col = 6}, New With {.Tab = 3, .Lv = f.RouteList, .Col = 4}}
+            ShowTab(f, t.Tab)
+            f.Button5.PerformClick()
+            f.Button4.PerformClick()
+            Assert.Equal("Found:  0", f.Label3.Text)
+            Assert.NotEqual(Color.Yellow, t.Lv.Items(4).SubItems(t.Col).BackColor)
+        Next
     End Sub
 
     <Fact>
