@@ -232,9 +232,9 @@ Partial Public Class Form1
             highlight("SID", 0)
             highlight("Arrival Runway", 1)
             highlight("Departure Runway", 0)
-            arr = Split(Label6.Text)
+            arr = Split(Replace(Label6.Text, ":", ": "))
             If UBound(arr) > 0 Then Button2.Text = arr(1)
-            arr = Split(Label7.Text)
+            arr = Split(Replace(Label7.Text, ":", ": "))
             If UBound(arr) > 0 Then Button10.Text = arr(1)
         End If
         Exit Sub

@@ -638,8 +638,9 @@ Partial Public Class Form1
                 Next
             Next
 
-            ' Blank entries are shifted toward the end so the filled menu items come first.
-            For n = 0 To 7
+            ' Blank entries are shifted toward the end, from the last one back, so the filled menu
+            ' items come first even after several blanks in a row.
+            For n = 7 To 0 Step -1
 
                 If _recentFiles(n) = "" And n < 7 Then
                     For j As Integer = n To 6
@@ -667,9 +668,7 @@ Partial Public Class Form1
 
         Dim j As Integer
         Dim loc As Integer = -1
-        ' The search starts at 1, so a path already at index 0 falls through to the Else branch.
-        ' That puts a second copy at index 1, which updatemenus then clears as a duplicate.
-        For j = 1 To 7
+        For j = 0 To 7
             If _recentFiles(j) = ff Then
                 loc = j
                 Exit For

@@ -1,0 +1,295 @@
+''' <summary>
+''' Start, scan, open, recent files, timer, save, error reports and Options (jobs 1-5, 7-9), with the
+''' settings file, recent-list, issues, import and error-report rules they rest on.
+''' </summary>
+Public Class FileTests
+    Implements IDisposable
+
+    Private ReadOnly timers As New List(Of Timer)
+    Private ReadOnly dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS/taltarex.dat")
+    Private ReadOnly flight As String = Path.Combine(Data, "a-flight.log")
+    Private ReadOnly crash As String = Path.Combine(Data, "a-crash.log")
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath, "a-" & Guid.NewGuid.ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timers.ForEach(Sub(t) t.Stop())
+        Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>A taltarex.dat text: defaults, with lines set by (line, value) pairs.</summary>
+    Private Shared Function Sett(ParamArray kv() As Object) As String
+        Dim l() As String = Split("4.67||||||||||1100|800|1||0|testpilot|1|0|3||0|0|0|0|0|0||0|9|0|0||2|0|", "|")
+        For i = 0 To kv.Length - 1 Step 2
+            l(kv(i)) = kv(i + 1)
+        Next
+        Return Join(l, vbCrLf) & vbCrLf
+    End Function
+
+    ''' <summary>Runs act on the next shown form of that type name (modal dialogs).</summary>
+    Private Sub OnForm(name As String, act As Action(Of Form))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim fm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = name AndAlso x.Visible)
+                               If fm Is Nothing Then Exit Sub
+                               t.Stop()
+                               act(fm)
+                           End Sub
+        timers.Add(t)
+        t.Start()
+    End Sub
+
+    ''' <summary>Types p into the next file dialog and presses Open or Save.</summary>
+    Private Sub Answer(p As String)
+        OnForm("DialogForm", Sub(fm)
+                                 fm.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = p
+                                 fm.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" Or b.Text = "Save").PerformClick()
+                             End Sub)
+    End Sub
+
+    Private Shared Function Rows(f As Form1) As String
+        Return String.Join(vbLf, f.AtisList.Items.Cast(Of ListViewItem).Select(Function(li) li.SubItems(li.SubItems.Count - 1).Text))
+    End Function
+
+    Private Shared Function Menus(f As Form1) As String
+        Return String.Join("|", f.ToolStripMenuItem1.DropDownItems.Cast(Of ToolStripItem).Take(8).Select(Function(m) m.Text))
+    End Function
+
+    ''' <summary>Runs a, whose last step (Process.Start of the text file, no Try) throws under mono.</summary>
+    Private Shared Sub Opening(a As Action)
+        Try
+            a()
+        Catch ex As ComponentModel.Win32Exception
+        End Try
+    End Sub
+
+    Private Function Tmp(name As String) As String
+        Return Path.Combine(dir, name)
+    End Function
+
+    Private Shared Function Sys(name As String) As String
+        Return Path.Combine(Application.StartupPath, "system", name)
+    End Function
+
+    <Fact>
+    Public Sub Job1_StartsWithAndWithoutSettings()
+        Dim f As Form1 = Start()
+        Assert.True(f.Visible)
+        Assert.Equal("File", f.MenuStrip1.Items(0).Text)
+        Assert.Equal(13, f.TabControl1.TabCount)
+        f = Start(Sett(1, flight, 2, crash, 13, "Heathrow"))
+        Assert.Equal(crash & "|||||||", Menus(f))
+        Assert.Equal("Heathrow", f.TextBox2.Text)
+        Assert.Equal(flight, Module2.pthbatc)
+    End Sub
+
+    <Fact>
+    Public Sub Job2_ScanPlayerLogFillsTheTabs()
+        Dim f As Form1 = Start(Sett(1, flight))
+        f.Button1.PerformClick()
+        Assert.Equal(4, f.AtisList.Items.Count)
+        Assert.Contains("London Control", f.ContactList.Items(1).SubItems(1).Text)
+        Assert.Equal(f.AtisList.Items.Count, f.RouteList.Items.Count)
+        Assert.True(f.TimeLineList.Items.Count >= 4)
+        Assert.Equal("Dep:EGLL 27R", f.Label6.Text)
+        Assert.Contains("Heathrow information Alpha", f.RichTextOutput.Text)
+        Assert.Equal("KL1234", f.AllFlightsList.Items(0).SubItems(1).Text)
+        Assert.True(f.GMapControl1.Overlays.Count > 0)
+    End Sub
+
+    <Fact>
+    Public Sub Job3_PreviousLogOpenLogAndArchivedLog()
+        File.Copy(flight, Tmp("player-prev.log"))
+        Dim f As Form1 = Start(Sett(1, Tmp("player.log")))
+        f.ToolStripMenuItem17.PerformClick()
+        Assert.Contains("say again", Rows(f))
+        Answer(crash)
+        f.OpenLogToolStripMenuItem.PerformClick()
+        Assert.Contains("hold short", Rows(f))
+        Answer(flight)
+        f.ToolStripMenuItem7.PerformClick()
+        Assert.Contains("say again", Rows(f))
+        Assert.Equal(flight & "|" & crash & "||||||", Menus(f))
+    End Sub
+
+    <Fact>
+    Public Sub Job4_RecentEntryOpensAndComesFirst_ClearAllEmpties()
+        Dim f As Form1 = Start(Sett(2, flight, 3, crash))
+        f.Men2ToolStripMenuItem.PerformClick()
+        Assert.Contains("hold short", Rows(f))
+        Assert.Equal(crash & "|" & flight & "||||||", Menus(f))
+        f.ClearAllToolStripMenuItem.PerformClick()
+        Assert.Equal("|||||||", Menus(f))
+    End Sub
+
+    <Fact>
+    Public Sub Job5_TimerRereadsTheLogUntilStopped()
+        Dim log As String = Tmp("player.log")
+        File.Copy(flight, log)
+        Dim f As Form1 = Start(Sett(1, log, 17, 1))
+        f.Button1.PerformClick()
+        f.ComboBox1.Text = "15 sec"
+        f.Button8.PerformClick()
+        Assert.True(f.Timer1.Enabled)
+        Assert.Equal(15000, f.Timer1.Interval)
+        File.AppendAllText(log, "[lat: 52.3100, lon: 4.7600, alt: 0, hdg: 90, spd: 5, time: Monday 11:30:00, lastfix: none]" & vbCrLf & "[Instruction] Speedbird 123, contact Schiphol Ground 121.800." & vbCrLf)
+        GetType(Form1).GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer1, EventArgs.Empty})
+        Assert.Contains("Schiphol Ground", Rows(f))
+        f.Button8.PerformClick()
+        Assert.False(f.Timer1.Enabled)
+        f.Button8.PerformClick()
+        Assert.True(f.Timer1.Enabled)
+        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.PictureBox10, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        Assert.False(f.Timer1.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub Job7_SaveCopyArchiveExportAndAddOnLog()
+        Dim log As String = Tmp("player.log")
+        File.Copy(flight, log)
+        File.WriteAllText(Tmp("BeyondATC.log"), "add-on log")
+        Dim f As Form1 = Start(Sett(1, log, 31, dir))
+        f.Button1.PerformClick()
+        Answer(Tmp("copy.log"))
+        f.SaveCopyToolStripMenuItem.PerformClick()
+        Assert.Equal(File.ReadAllText(log), File.ReadAllText(Tmp("copy.log")))
+        Dim suggested As String = ""
+        OnForm("DialogForm", Sub(fm) suggested = f.SaveFileDialog1.FileName)
+        Answer(Tmp("arch.log"))
+        f.ToolStripMenuItem2.PerformClick()
+        Assert.EndsWith(Date.Now.ToString("yyyy-MM-dd") & "(EGLL-EHAM).log", suggested)
+        Assert.Contains("say again", File.ReadAllText(Tmp("arch.log")))
+        Answer(Tmp("list.csv"))
+        f.CSVToolStripMenuItem1.PerformClick()
+        Dim csv() As String = File.ReadAllLines(Tmp("list.csv"))
+        Assert.StartsWith("Frequency" & vbTab & "Voice", csv(0))
+        Assert.Equal(f.AtisList.Items.Count + 1, csv.Length)
+        Answer(Tmp("addon.log"))
+        f.BeyondATClogToolStripMenuItem.PerformClick()
+        Assert.Equal("add-on log", File.ReadAllText(Tmp("addon.log")))
+    End Sub
+
+    <Fact>
+    Public Sub Job8_CrashReportMenusWriteTextFiles()
+        Dim f As Form1 = Start(Sett())
+        f.parse_log(crash, 0)
+        File.Delete(Sys("currentlog_error.txt"))
+        File.Delete(Sys("1.txt"))
+        f.CurrentLogToolStripMenuItem.PerformClick()
+        Assert.Contains("error dialog", File.ReadAllText(Sys("currentlog_error.txt")))
+        Opening(AddressOf f.SeeAllErrorsToolStripMenuItem.PerformClick)
+        Assert.Contains("NullReferenceException", File.ReadAllText(Sys("1.txt")))
+        f.ToolStripMenuItem5.PerformClick()
+        Assert.Equal(File.ReadAllText(crash), File.ReadAllText(Sys("1.txt")))
+        Answer(flight)
+        f.OpenLogToolStripMenuItem1.PerformClick()
+        Assert.Contains("Contains no error report", Host.Messages)
+    End Sub
+
+    <Fact>
+    Public Sub Job9_OptionsOkStoresAndSurvivesRestart_CancelLeaves()
+        Dim f As Form1 = Start(Sett(1, flight))
+        Dim shown As String = ""
+        OnForm("Form2", Sub(fm)
+                            Dim o = DirectCast(fm, Form2)
+                            shown = o.TextBox1.Text & "|" & o.TextBox2.Text
+                            o.TextBox1.Text = crash
+                            o.TextBox2.Text = "newpilot"
+                            o.TextBox3.Text = "/arch"
+                            o.TextBox4.Text = "/gsx"
+                            o.TextBox5.Text = "15"
+                            o.CheckBox1.Checked = True
+                            o.Button1.PerformClick()
+                        End Sub)
+        f.OptionsToolStripMenuItem.PerformClick()
+        Assert.Equal(flight & "|testpilot", shown)
+        Assert.Equal(crash & "|newpilot|/arch|/gsx|15|True", String.Join("|", {pthbatc, simb, archpth, gsxpth, mls, shwtimer}))
+        Assert.True(f.Button8.Enabled)
+        Assert.Equal("15 miles", f.CheckBox11.Text)
+        OnForm("Form2", Sub(fm)
+                            DirectCast(fm, Form2).TextBox2.Text = "other"
+                            DirectCast(fm, Form2).Button2.PerformClick()
+                        End Sub)
+        f.OptionsToolStripMenuItem.PerformClick()
+        Assert.Equal("newpilot", simb)
+        f.Close()
+        pthbatc = "" : simb = "" : archpth = "" : gsxpth = "" : mls = 9 : shwtimer = False
+        f = Start(File.ReadAllText(dat))
+        Assert.Equal(crash & "|newpilot|/arch|/gsx|15|True", String.Join("|", {pthbatc, simb, archpth, gsxpth, mls, shwtimer}))
+        Assert.True(f.Button8.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub Rule_RecentOrder_NewFirstRepeatsDroppedBlanksLast_KeptOverRestart()
+        Dim f As Form1 = Start(Sett(2, "a.log", 5, "b.log", 6, "a.log", 7, "c.log"))
+        Assert.Equal("a.log|b.log|c.log|||||", Menus(f))
+        For Each p In {"d", "d", "e", "f", "g", "h", "b"}
+            f.sort_menu(p & ".log")
+            f.updatemenus()
+        Next
+        Assert.Equal("b.log|h.log|g.log|f.log|e.log|d.log|a.log|c.log", Menus(f))
+        f.sort_menu("b.log")
+        f.updatemenus()
+        Assert.Equal("b.log|h.log|g.log|f.log|e.log|d.log|a.log|c.log", Menus(f))
+        f.sort_menu("i.log")
+        f.updatemenus()
+        f.Close()
+        f = Start(File.ReadAllText(dat))
+        Assert.Equal("i.log|b.log|h.log|g.log|f.log|e.log|d.log|a.log", Menus(f))
+    End Sub
+
+    <Fact>
+    Public Sub Rule_SettingsWrittenOnCloseAreThoseReadAtStart()
+        Dim s As String = Sett(1, "/p/player.log", 2, "/l/a.log", 3, "/l/b.log", 10, 1000, 11, 700, 12, 0, 13, "EHAM", 14, 3, 15, "pilot2",
+                               17, 1, 18, 4, 19, "/t/traffic.log", 21, -1, 22, -1, 25, -1, 26, "EBBR", 27, -1, 28, 12, 29, -1, 30, 1,
+                               31, "/arch", 32, 5, 33, -1, 34, "/gsx")
+        Dim f As Form1 = Start(s)
+        Assert.True(f.RadioButton4.Checked)
+        Assert.Equal(3, f.TabControl1.SelectedIndex)
+        Assert.Equal("12", f.TextBox10.Text)
+        File.Delete(dat)
+        f.Close()
+        Assert.Equal(s, File.ReadAllText(dat))
+    End Sub
+
+    <Fact>
+    Public Sub Rule_IssuesListOrangeAndOrangeRedRowsWithTime()
+        Dim f As Form1 = Start(Sett())
+        f.parse_log(flight, 0)
+        Assert.Equal("10:00:00  Speedbird 123, radar contact, say again your request." & vbCrLf &
+                     "10:20:00  Speedbird 123, turn left immediately heading 090." & vbCrLf, f.TextBox4.Text)
+    End Sub
+
+    <Fact>
+    Public Sub Rule_RecentEntryWithoutLogIsImportedAsList()
+        Dim f As Form1 = Start(Sett(2, Path.Combine(Data, "a-list.txt")))
+        f.Men1ToolStripMenuItem.PerformClick()
+        Assert.Equal("Speedbird 123, climb FL050|Say again|Wilco|Stop immediately", Rows(f).Replace(vbLf, "|"))
+        Assert.Equal(Color.Yellow, f.AtisList.Items(0).SubItems(4).ForeColor)
+        Assert.Equal(Color.Orange, f.AtisList.Items(1).SubItems(4).ForeColor)
+        Assert.Equal(Color.OrangeRed, f.AtisList.Items(3).SubItems(4).ForeColor)
+        Assert.Equal(3, f.ContactList.Items.Count)
+        Assert.Equal("EGLL|EHAM", String.Join("|", f.ListBox4.Items.Cast(Of String)))
+    End Sub
+
+    <Fact>
+    Public Sub Rule_ErrorReportExcerptAndAllErrorLines()
+        Dim f As Form1 = Start(Sett())
+        f.get_errors(crash, 0)
+        Assert.Equal("1)  say hold short" & vbCrLf & "error dialog: speech service stopped" & vbCrLf &
+                     "NullReferenceException: Object reference not set" & vbCrLf, File.ReadAllText(Sys("currentlog_error.txt")))
+        Dim other As String = Tmp("c.log")
+        File.WriteAllText(other, "start" & vbCrLf & "Unity Crash at 11:00" & vbCrLf & "refreshing" & vbCrLf)
+        f.get_errors(other, 0)
+        Assert.Equal("Crash at 11:00" & vbCrLf, File.ReadAllText(Sys("currentlog_error.txt")))
+        f.parse_log(crash, 0)
+        Opening(AddressOf f.all_errors)
+        Assert.Equal("Showing error dialog: speech service stopped" & vbCrLf & "NullReferenceException: Object reference not set" & vbCrLf, File.ReadAllText(Sys("1.txt")))
+        f.parse_log(flight, 0)
+        f.all_errors()
+        Assert.Contains("No errors found In log.", Host.Messages)
+    End Sub
+End Class
