@@ -126,7 +126,12 @@ Public Class MapTests
         Dim f As Form1 = Scan("b-flight.log", "24=-1")
         Dim col As Func(Of ListView, Integer, String()) = Function(lv, i) lv.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(i).Text).ToArray
         Assert.Equal({"B738", "A320", "A20N"}, col(f.AllFlightsList, 0))
-        ShowTab(f, 9)
+        ' The map tab's count is a link to the list.
+        Assert.Equal("Missing Liveries: 3", f.Label19.Text)
+        Raise(f.Label19, "OnMouseMove", Mouse(2, 2, MouseButtons.None))
+        Assert.Equal(Cursors.Hand, f.Label19.Cursor)
+        Raise(f.Label19, "OnMouseDown", Mouse(2, 2, MouseButtons.Left))
+        Assert.Equal(9, f.TabControl1.SelectedIndex)
         Raise(f.AllFlightsList, "OnColumnClick", New ColumnClickEventArgs(0))
         Assert.Equal({"A20N", "A320", "B738"}, col(f.AllFlightsList, 0))
         Raise(f.AllFlightsList, "OnColumnClick", New ColumnClickEventArgs(0))
