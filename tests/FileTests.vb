@@ -142,7 +142,7 @@ Public Class FileTests
         Assert.False(f.Timer1.Enabled)
         f.Button8.PerformClick()
         Assert.True(f.Timer1.Enabled)
-        GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.PictureBox10, {New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0)})
+        Raise(f.PictureBox10, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 1, 1, 0))
         Assert.False(f.Timer1.Enabled)
     End Sub
 

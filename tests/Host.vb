@@ -21,6 +21,16 @@ Public Module Host
         Return f
     End Function
 
+    ''' <summary>A private field of the form.</summary>
+    Public Function Fld(f As Form1, name As String) As Object
+        Return GetType(Form1).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
+    End Function
+
+    ''' <summary>Raises a control's event as the user's action would, e.g. Raise(lv, "OnColumnClick", args).</summary>
+    Public Sub Raise(c As Control, name As String, e As EventArgs)
+        c.GetType.GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(c, {e})
+    End Sub
+
     Private Sub closer_Tick(sender As Object, e As EventArgs) Handles closer.Tick
         For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList
             If fm.GetType.Name = "MessageBoxForm" Then

@@ -12,15 +12,6 @@ Public MustInherit Class BTestBase
         Return f
     End Function
 
-    Shared Function Fld(f As Form1, name As String) As Object
-        Return GetType(Form1).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-    End Function
-
-    ' Raises a control's event as the user's action would, e.g. Raise(lv, "OnColumnClick", args).
-    Shared Sub Raise(c As Control, name As String, e As EventArgs)
-        c.GetType.GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(c, {e})
-    End Sub
-
     Shared Sub ShowTab(f As Form1, i As Integer)
         Dim r As Rectangle = f.TabControl1.GetTabRect(i)
         Raise(f.TabControl1, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, r.X + 3, r.Y + 3, 0))

@@ -8,14 +8,9 @@ Public MustInherit Class CHelp
         Return String.Join(vbCrLf, l)
     End Function
 
-    Shared Function Fld(f As Form1, name As String) As Object
-        Return GetType(Form1).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)
-    End Function
-
     ''' <summary>Raises a left-button mouse event (MouseDown, MouseUp, MouseDoubleClick) of a control.</summary>
     Shared Sub Mouse(c As Control, ev As String)
-        GetType(Control).GetMethod("On" & ev, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).
-            Invoke(c, {New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0)})
+        Raise(c, "On" & ev, New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
     End Sub
 
     ''' <summary>When a modal dialog of type T shows, runs act on it and closes it.</summary>
