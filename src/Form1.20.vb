@@ -141,16 +141,24 @@ L0:
             Case 3 : lv = FlightListView
             Case 4 : lv = TimeLineList
         End Select
+        Dim s As String = rows_text(lv.SelectedItems)
+        If s <> "" Then Clipboard.SetText(s)
+    End Sub
+
+    ''' <summary>
+    ''' The rows as text, cells tab-separated, a row a line (Copy and Print).
+    ''' </summary>
+    Function rows_text(ByVal rows As IEnumerable) As String
         Dim s As String = ""
-        For Each li As ListViewItem In lv.SelectedItems
+        For Each li As ListViewItem In rows
             Dim cells As New List(Of String)
             For Each c As ListViewItem.ListViewSubItem In li.SubItems
                 cells.Add(c.Text)
             Next
             s &= Join(cells.ToArray, vbTab) & vbCrLf
         Next
-        If s <> "" Then Clipboard.SetText(s)
-    End Sub
+        Return s
+    End Function
 
     ''' <summary>
     ''' Finds ss in the SimBrief plan text from _searchPending on, selects it and moves past it, so

@@ -26,14 +26,7 @@ Partial Public Class Form1
 
     Private Sub ToolStripMenuItem3_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItem3.Click
         ' PrintPage prints the lines of txt from printline on, one ATC row a line.
-        txt = ""
-        For Each li As ListViewItem In AtisList.Items
-            For i As Integer = 0 To li.SubItems.Count - 1
-                txt &= li.SubItems(i).Text
-                If i < li.SubItems.Count - 1 Then txt &= vbTab
-            Next
-            txt &= vbCrLf
-        Next
+        txt = rows_text(AtisList.Items)
         printline = 0
         PrintDialog1.Document = PrintDocument1
         If PrintDialog1.ShowDialog() = DialogResult.OK Then PrintDocument1.Print()

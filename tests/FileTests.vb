@@ -5,7 +5,6 @@
 Public Class FileTests
     Implements IDisposable
 
-    Private ReadOnly timers As New List(Of Timer)
     Private ReadOnly dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS/taltarex.dat")
     Private ReadOnly flight As String = Path.Combine(Data, "a-flight.log")
     Private ReadOnly crash As String = Path.Combine(Data, "a-crash.log")
@@ -16,30 +15,7 @@ Public Class FileTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        timers.ForEach(Sub(t) t.Stop())
         Directory.Delete(dir, True)
-    End Sub
-
-    ''' <summary>A taltarex.dat text: defaults, with lines set by (line, value) pairs.</summary>
-    Private Shared Function Sett(ParamArray kv() As Object) As String
-        Dim l() As String = Split("4.67||||||||||1100|800|1||0|testpilot|1|0|3||0|0|0|0|0|0||0|9|0|0||2|0|", "|")
-        For i = 0 To kv.Length - 1 Step 2
-            l(kv(i)) = kv(i + 1)
-        Next
-        Return Join(l, vbCrLf) & vbCrLf
-    End Function
-
-    ''' <summary>Runs act on the next shown form of that type name (modal dialogs).</summary>
-    Private Sub OnForm(name As String, act As Action(Of Form))
-        Dim t As New Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               Dim fm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = name AndAlso x.Visible)
-                               If fm Is Nothing Then Exit Sub
-                               t.Stop()
-                               act(fm)
-                           End Sub
-        timers.Add(t)
-        t.Start()
     End Sub
 
     ''' <summary>Types p into the next file dialog and presses Open or Save.</summary>
@@ -49,10 +25,6 @@ Public Class FileTests
                                  fm.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" Or b.Text = "Save").PerformClick()
                              End Sub)
     End Sub
-
-    Private Shared Function Rows(f As Form1) As String
-        Return String.Join(vbLf, f.AtisList.Items.Cast(Of ListViewItem).Select(Function(li) li.SubItems(li.SubItems.Count - 1).Text))
-    End Function
 
     Private Shared Function Menus(f As Form1) As String
         Return String.Join("|", f.ToolStripMenuItem1.DropDownItems.Cast(Of ToolStripItem).Take(8).Select(Function(m) m.Text))
@@ -80,7 +52,7 @@ Public Class FileTests
         Assert.True(f.Visible)
         Assert.Equal("File", f.MenuStrip1.Items(0).Text)
         Assert.Equal(13, f.TabControl1.TabCount)
-        f = Start(Sett(1, flight, 2, crash, 13, "Heathrow"))
+        f = Start(Settings(1, flight, 2, crash, 13, "Heathrow"))
         Assert.Equal(crash & "|||||||", Menus(f))
         Assert.Equal("Heathrow", f.TextBox2.Text)
         Assert.Equal(flight, Module2.pthbatc)
@@ -88,7 +60,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Job2_ScanPlayerLogFillsTheTabs()
-        Dim f As Form1 = Start(Sett(1, flight))
+        Dim f As Form1 = Start(Settings(1, flight))
         f.Button1.PerformClick()
         Assert.Equal(4, f.AtisList.Items.Count)
         Assert.Contains("London Control", f.ContactList.Items(1).SubItems(1).Text)
@@ -103,23 +75,23 @@ Public Class FileTests
     <Fact>
     Public Sub Job3_PreviousLogOpenLogAndArchivedLog()
         File.Copy(flight, Tmp("player-prev.log"))
-        Dim f As Form1 = Start(Sett(1, Tmp("player.log")))
+        Dim f As Form1 = Start(Settings(1, Tmp("player.log")))
         f.ToolStripMenuItem17.PerformClick()
-        Assert.Contains("say again", Rows(f))
+        Assert.Contains("say again", Rows(f.AtisList, 6))
         Answer(crash)
         f.OpenLogToolStripMenuItem.PerformClick()
-        Assert.Contains("hold short", Rows(f))
+        Assert.Contains("hold short", Rows(f.AtisList, 6))
         Answer(flight)
         f.ToolStripMenuItem7.PerformClick()
-        Assert.Contains("say again", Rows(f))
+        Assert.Contains("say again", Rows(f.AtisList, 6))
         Assert.Equal(flight & "|" & crash & "||||||", Menus(f))
     End Sub
 
     <Fact>
     Public Sub Job4_RecentEntryOpensAndComesFirst_ClearAllEmpties()
-        Dim f As Form1 = Start(Sett(2, flight, 3, crash))
+        Dim f As Form1 = Start(Settings(2, flight, 3, crash))
         f.Men2ToolStripMenuItem.PerformClick()
-        Assert.Contains("hold short", Rows(f))
+        Assert.Contains("hold short", Rows(f.AtisList, 6))
         Assert.Equal(crash & "|" & flight & "||||||", Menus(f))
         f.ClearAllToolStripMenuItem.PerformClick()
         Assert.Equal("|||||||", Menus(f))
@@ -129,7 +101,7 @@ Public Class FileTests
     Public Sub Job5_TimerRereadsTheLogUntilStopped()
         Dim log As String = Tmp("player.log")
         File.Copy(flight, log)
-        Dim f As Form1 = Start(Sett(1, log, 17, 1))
+        Dim f As Form1 = Start(Settings(1, log, 17, 1))
         f.Button1.PerformClick()
         f.ComboBox1.Text = "15 sec"
         f.Button8.PerformClick()
@@ -137,7 +109,7 @@ Public Class FileTests
         Assert.Equal(15000, f.Timer1.Interval)
         File.AppendAllText(log, "[lat: 52.3100, lon: 4.7600, alt: 0, hdg: 90, spd: 5, time: Monday 11:30:00, lastfix: none]" & vbCrLf & "[Instruction] Speedbird 123, contact Schiphol Ground 121.800." & vbCrLf)
         GetType(Form1).GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer1, EventArgs.Empty})
-        Assert.Contains("Schiphol Ground", Rows(f))
+        Assert.Contains("Schiphol Ground", Rows(f.AtisList, 6))
         f.Button8.PerformClick()
         Assert.False(f.Timer1.Enabled)
         f.Button8.PerformClick()
@@ -151,7 +123,7 @@ Public Class FileTests
         Dim log As String = Tmp("player.log")
         File.Copy(flight, log)
         File.WriteAllText(Tmp("BeyondATC.log"), "add-on log")
-        Dim f As Form1 = Start(Sett(1, log, 31, dir))
+        Dim f As Form1 = Start(Settings(1, log, 31, dir))
         f.Button1.PerformClick()
         Answer(Tmp("copy.log"))
         f.SaveCopyToolStripMenuItem.PerformClick()
@@ -174,7 +146,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Job8_CrashReportMenusWriteTextFiles()
-        Dim f As Form1 = Start(Sett())
+        Dim f As Form1 = Start(Settings())
         f.parse_log(crash, 0)
         File.Delete(Sys("currentlog_error.txt"))
         File.Delete(Sys("1.txt"))
@@ -191,7 +163,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Job9_OptionsOkStoresAndSurvivesRestart_CancelLeaves()
-        Dim f As Form1 = Start(Sett(1, flight))
+        Dim f As Form1 = Start(Settings(1, flight))
         Dim shown As String = ""
         OnForm("Form2", Sub(fm)
                             Dim o = DirectCast(fm, Form2)
@@ -224,7 +196,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Rule_RecentOrder_NewFirstRepeatsDroppedBlanksLast_KeptOverRestart()
-        Dim f As Form1 = Start(Sett(2, "a.log", 5, "b.log", 6, "a.log", 7, "c.log"))
+        Dim f As Form1 = Start(Settings(2, "a.log", 5, "b.log", 6, "a.log", 7, "c.log"))
         Assert.Equal("a.log|b.log|c.log|||||", Menus(f))
         For Each p In {"d", "d", "e", "f", "g", "h", "b"}
             f.sort_menu(p & ".log")
@@ -243,7 +215,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Rule_SettingsWrittenOnCloseAreThoseReadAtStart()
-        Dim s As String = Sett(1, "/p/player.log", 2, "/l/a.log", 3, "/l/b.log", 10, 1000, 11, 700, 12, 0, 13, "EHAM", 14, 3, 15, "pilot2",
+        Dim s As String = Settings(1, "/p/player.log", 2, "/l/a.log", 3, "/l/b.log", 10, 1000, 11, 700, 12, 0, 13, "EHAM", 14, 3, 15, "pilot2",
                                17, 1, 18, 4, 19, "/t/traffic.log", 21, -1, 22, -1, 25, -1, 26, "EBBR", 27, -1, 28, 12, 29, -1, 30, 1,
                                31, "/arch", 32, 5, 33, -1, 34, "/gsx")
         Dim f As Form1 = Start(s)
@@ -257,7 +229,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Rule_IssuesListOrangeAndOrangeRedRowsWithTime()
-        Dim f As Form1 = Start(Sett())
+        Dim f As Form1 = Start(Settings())
         f.parse_log(flight, 0)
         Assert.Equal("10:00:00  Speedbird 123, radar contact, say again your request." & vbCrLf &
                      "10:20:00  Speedbird 123, turn left immediately heading 090." & vbCrLf, f.TextBox4.Text)
@@ -265,9 +237,9 @@ Public Class FileTests
 
     <Fact>
     Public Sub Rule_RecentEntryWithoutLogIsImportedAsList()
-        Dim f As Form1 = Start(Sett(2, Path.Combine(Data, "a-list.txt")))
+        Dim f As Form1 = Start(Settings(2, Path.Combine(Data, "a-list.txt")))
         f.Men1ToolStripMenuItem.PerformClick()
-        Assert.Equal("Speedbird 123, climb FL050|Say again|Wilco|Stop immediately", Rows(f).Replace(vbLf, "|"))
+        Assert.Equal("Speedbird 123, climb FL050,Say again,Wilco,Stop immediately", Rows(f.AtisList, 4))
         Assert.Equal(Color.Yellow, f.AtisList.Items(0).SubItems(4).ForeColor)
         Assert.Equal(Color.Orange, f.AtisList.Items(1).SubItems(4).ForeColor)
         Assert.Equal(Color.OrangeRed, f.AtisList.Items(3).SubItems(4).ForeColor)
@@ -277,7 +249,7 @@ Public Class FileTests
 
     <Fact>
     Public Sub Rule_ErrorReportExcerptAndAllErrorLines()
-        Dim f As Form1 = Start(Sett())
+        Dim f As Form1 = Start(Settings())
         f.get_errors(crash, 0)
         Assert.Equal("1)  say hold short" & vbCrLf & "error dialog: speech service stopped" & vbCrLf &
                      "NullReferenceException: Object reference not set" & vbCrLf, File.ReadAllText(Sys("currentlog_error.txt")))

@@ -1,9 +1,8 @@
 Public Class GsxTests
-    Inherits CHelp
 
     <Fact>
     Public Sub GsxTabFromLogLines()
-        Dim f As Form1 = Start(Cfg(Path.Combine(Data, "c-gsx.log"), tab:=12))
+        Dim f As Form1 = Start(Settings(1, Path.Combine(Data, "c-gsx.log"), 14, 12))
         f.Button1.PerformClick()
         ' "|" is a line break, "~" a tab: time prefixes, ** executed flows **, gate details, a repeat dropped, menu options from 0.
         Assert.Equal(("|  lat: 51.4700||~ Requesting services at gate B 32||~**  Execute Gate Assignment Flow for gate: B 32 **||" &
@@ -24,7 +23,7 @@ Public Class GsxTests
         Assert.Equal("Chk Web GSX EGLL", f.Button7.Text)
         Assert.Equal("Chk Web GSX EHAM", f.Button9.Text)
 
-        f = Start(Cfg(Path.Combine(Data, "flight.log"), tab:=12))
+        f = Start(Settings(1, Path.Combine(Data, "flight.log"), 14, 12))
         f.Button1.PerformClick()
         Assert.Equal("No GSX data found", f.GsxRichTextBox.Text)
         Assert.Equal("-- not available --", f.Label32.Text)
@@ -32,25 +31,27 @@ Public Class GsxTests
 
     <Fact>
     Public Sub ProfilesParkingSpotsAndSpotDialog()
-        Dim f As Form1 = Start(Cfg(gsx:=Path.Combine(Data, "c-gsx")))
+        Dim f As Form1 = Start(Settings(34, Path.Combine(Data, "c-gsx")))
         f.TabControl1.SelectedIndex = 12
         Assert.Equal({"EGLL-lhr.ini"}, f.ListBox1.Items.Cast(Of String))
         f.ListBox1.SelectedIndex = 0
-        Mouse(f.ListBox1, "MouseDown")
+        Raise(f.ListBox1, "OnMouseDown", Mouse(2, 2))
         Assert.Equal({"Gate B 32: SafedockT2", "Parking 12: marshaller (jetway)", "ramp 5B: marshaller "}, f.ListBox3.Items.Cast(Of String))
 
         Dim opened = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("STUB_OPEN_LOG", opened)
         Dim title = "", text = ""
-        OnDialog(Of Form3)(Sub(d)
-                               title = d.Text : text = d.ConfigTextBox.Text
-                               d.Button6.PerformClick()
-                           End Sub)
+        OnForm("Form3", Sub(fm)
+                            Dim d = DirectCast(fm, Form3)
+                            title = d.Text : text = d.ConfigTextBox.Text
+                            d.Button6.PerformClick()
+                            d.Close()
+                        End Sub)
         f.ListBox3.SelectedIndex = 0
-        Mouse(f.ListBox3, "MouseDown")
+        Raise(f.ListBox3, "OnMouseDown", Mouse(2, 2))
         Assert.Equal("Gate B 32", title)
         Assert.Equal(String.Join(vbCrLf, "pos=51.47102 -0.48830", "parkingsystem=SafedockT2", "hasjetway=1", "pushback=3 (Left & Right)", "pushbacklabels=Left | Right", ""), text)
-        Mouse(f.ListBox1, "MouseDoubleClick")
+        Raise(f.ListBox1, "OnMouseDoubleClick", Mouse(2, 2))
         ' Both the dialog's Open Config File and the double-click open the profile in Notepad.
         Dim want = "NOTEPAD.EXE " & Path.Combine(Data, "c-gsx") & "\EGLL-lhr.ini"
         For i = 1 To 50

@@ -6,9 +6,21 @@ Public Module Host
     Public Messages As New List(Of String)
     Public ReadOnly Data As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
     Private WithEvents closer As Timer
+    Private ReadOnly waiting As New List(Of Timer)
+
+    ''' <summary>A taltarex.dat text (see savedat): defaults, with lines set by (line, value) pairs.</summary>
+    Public Function Settings(ParamArray kv() As Object) As String
+        Dim l() As String = Split("4.67||||||||||1100|800|1||0|testpilot|1|0|3||0|0|0|0|0|0||0|9|0|0||2|0|", "|")
+        For i = 0 To kv.Length - 1 Step 2
+            l(kv(i)) = kv(i + 1)
+        Next
+        Return Join(l, vbCrLf) & vbCrLf
+    End Function
 
     Public Function Start(Optional settings As String = Nothing) As Form1
         Messages.Clear()
+        waiting.ForEach(Sub(t) t.Stop())
+        waiting.Clear()
         Dim dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS")
         Directory.CreateDirectory(dat)
         If settings Is Nothing Then File.Delete(dat & "/taltarex.dat") Else File.WriteAllText(dat & "/taltarex.dat", settings)
@@ -30,6 +42,29 @@ Public Module Host
     Public Sub Raise(c As Control, name As String, e As EventArgs)
         c.GetType.GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType}, Nothing).Invoke(c, {e})
     End Sub
+
+    ''' <summary>Runs act on the next shown form of that type name (modal dialogs).</summary>
+    Public Sub OnForm(name As String, act As Action(Of Form))
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim fm = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.GetType.Name = name AndAlso x.Visible)
+                               If fm Is Nothing Then Exit Sub
+                               t.Stop()
+                               act(fm)
+                           End Sub
+        waiting.Add(t)
+        t.Start()
+    End Sub
+
+    Public Function Mouse(x As Integer, y As Integer, Optional b As MouseButtons = MouseButtons.Left) As MouseEventArgs
+        Return New MouseEventArgs(b, 1, x, y, 0)
+    End Function
+
+    ''' <summary>One column of a list (or all, col -1, cells joined by "|"), rows joined by ",".</summary>
+    Public Function Rows(lv As ListView, col As Integer) As String
+        Return String.Join(",", lv.Items.Cast(Of ListViewItem).Select(Function(i) If(col < 0,
+            String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(c) c.Text)), i.SubItems(col).Text)))
+    End Function
 
     Private Sub closer_Tick(sender As Object, e As EventArgs) Handles closer.Tick
         For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList

@@ -7,10 +7,6 @@ Public Class MapTests
         Return f.GMapControl1.Overlays(0).Routes.Where(Function(r) r.Name = "track").ToList
     End Function
 
-    Shared Function Mouse(x As Integer, y As Integer, Optional b As MouseButtons = MouseButtons.Left) As MouseEventArgs
-        Return New MouseEventArgs(b, 1, x, y, 0)
-    End Function
-
     Shared Function Shot(c As Control) As Bitmap
         Dim b As New Bitmap(c.Width, c.Height)
         c.DrawToBitmap(b, New Rectangle(0, 0, c.Width, c.Height))
@@ -65,7 +61,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub MousePositionStyleRangeCircleAndDeparture()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("b-flight.log", 28, 10)
         ShowTab(f, 11)
         Dim g As GMapControl = f.GMapControl1
         Raise(g, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, g.Width \ 2, g.Height \ 2, 0))
@@ -123,7 +119,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub LiveriesAndFlightsSortByColumnClick()
-        Dim f As Form1 = Scan("b-flight.log", "24=-1")
+        Dim f As Form1 = Scan("b-flight.log", 24, -1)
         Dim col As Func(Of ListView, Integer, String()) = Function(lv, i) lv.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(i).Text).ToArray
         Assert.Equal({"B738", "A320", "A20N"}, col(f.AllFlightsList, 0))
         ' The map tab's count is a link to the list.

@@ -1,13 +1,7 @@
 ''' <summary>Scans a log of tests/data through Button1 and reaches what only the form's events or fields show.</summary>
 Public MustInherit Class BTestBase
-    ' Settings lines (see savedat): "n=value" pairs replace the defaults.
-    Shared Function Scan(log As String, Optional sets As String = "") As Form1
-        Dim a() As String = Split("4.67||||||||||1200|900|0||0|testpilot|0|1|3||0|0|0|0|0|0||0|10|0|0||0|0|", "|")
-        a(1) = Path.Combine(Data, log)
-        For Each kv As String In Split(sets, ",")
-            If kv <> "" Then a(CInt(Split(kv, "=")(0))) = Split(kv, "=")(1)
-        Next
-        Dim f As Form1 = Start(Join(a, vbCrLf))
+    Shared Function Scan(log As String, ParamArray kv() As Object) As Form1
+        Dim f As Form1 = Start(Settings({1, Path.Combine(Data, log)}.Concat(kv).ToArray))
         f.Button1.PerformClick()
         Return f
     End Function

@@ -1,44 +1,8 @@
-''' <summary>Helpers of the service and GSX tests.</summary>
-Public MustInherit Class CHelp
-    ''' <summary>Settings: log path, tab, SimBrief user, map logos and call-sign labels, GSX folder.</summary>
-    Shared Function Cfg(Optional log = "", Optional tab = 0, Optional user = "testpilot", Optional labels = 0, Optional gsx = "") As String
-        Dim l = Enumerable.Repeat("0", 35).ToArray
-        For Each i In {2, 3, 4, 5, 6, 7, 8, 9, 13, 19, 26, 31} : l(i) = "" : Next
-        l(0) = "4.67" : l(1) = log : l(14) = tab : l(15) = user : l(17) = "1" : l(25) = labels : l(33) = labels : l(34) = gsx
-        Return String.Join(vbCrLf, l)
-    End Function
-
-    ''' <summary>Raises a left-button mouse event (MouseDown, MouseUp, MouseDoubleClick) of a control.</summary>
-    Shared Sub Mouse(c As Control, ev As String)
-        Raise(c, "On" & ev, New MouseEventArgs(MouseButtons.Left, 1, 2, 2, 0))
-    End Sub
-
-    ''' <summary>When a modal dialog of type T shows, runs act on it and closes it.</summary>
-    Shared Sub OnDialog(Of T As Form)(act As Action(Of T))
-        Dim tm As New Timer With {.Interval = 100}
-        AddHandler tm.Tick, Sub()
-                                Dim d = Application.OpenForms.OfType(Of T).FirstOrDefault
-                                If d Is Nothing OrElse Not d.Visible Then Return
-                                tm.Dispose()
-                                act(d)
-                                d.Close()
-                            End Sub
-        tm.Start()
-    End Sub
-
-    ''' <summary>One column of a list (or all, col -1, cells joined by "|"), rows joined by ",".</summary>
-    Shared Function Rows(lv As ListView, col As Integer) As String
-        Return String.Join(",", lv.Items.Cast(Of ListViewItem).Select(Function(i) If(col < 0,
-            String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(c) c.Text)), i.SubItems(col).Text)))
-    End Function
-End Class
-
 Public Class ServiceTests
-    Inherits CHelp
 
     <Fact>
     Public Sub LiveTrafficNearPositionDepartureAndDestination()
-        Dim f As Form1 = Start(Cfg(Path.Combine(Data, "flight.log"), labels:=-1))
+        Dim f As Form1 = Start(Settings(1, Path.Combine(Data, "flight.log"), 25, -1, 33, -1))
         f.Button1.PerformClick()
         ' Map tab, live traffic on: the flights around the own position (EHAM), with airline names.
         f.TabControl1.SelectedIndex = 11
@@ -71,7 +35,7 @@ Public Class ServiceTests
         Dim photo = Function(row As Integer)
                         f.FlightsList.SelectedItems.Clear()
                         f.FlightsList.Items(row).Selected = True
-                        Mouse(f.FlightsList, "MouseUp")
+                        Raise(f.FlightsList, "OnMouseUp", Mouse(2, 2))
                         Dim pic As Bitmap = Fld(f, "_backgroundBitmap")
                         Return pic.GetPixel(pic.Width \ 2, pic.Height \ 2).A
                     End Function
@@ -102,12 +66,12 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub SimBriefDocumentsRouteImagesAndPlanText()
-        Dim f As Form1 = Start(Cfg(user:="nobody"))
+        Dim f As Form1 = Start(Settings(15, "nobody"))
         f.TabControl1.SelectedIndex = 10
         f.Button12.PerformClick()
         Assert.Equal({"Username not known"}, Messages)
 
-        f = Start(Cfg())
+        f = Start(Settings())
         f.TabControl1.SelectedIndex = 10
         f.Button12.PerformClick()
         Assert.Equal({"EGLLEHAM_PDF_1700000000.pdf", "EGLLEHAM_MSFS_1700000000.pln"}, f.ListBox2.Items.Cast(Of String))
@@ -135,13 +99,16 @@ Public Class ServiceTests
     Public Sub AboutBoxAndUpdateCheck()
         If Environment.GetEnvironmentVariable("C_SAME_VERSION") = "1" Then
             ' The second run of this test (below), against a server that has the program's version.
-            Start(Cfg()).ToolStripMenuItem6.PerformClick()
+            Start(Settings()).ToolStripMenuItem6.PerformClick()
             Assert.Equal({"You have the latest version."}, Messages)
             Return
         End If
-        Dim f As Form1 = Start(Cfg())
+        Dim f As Form1 = Start(Settings())
         Dim about = ""
-        OnDialog(Of Infor)(Sub(d) about = d.Label2.Text)
+        OnForm("Infor", Sub(d)
+                             about = DirectCast(d, Infor).Label2.Text
+                             d.Close()
+                         End Sub)
         f.AboutToolStripMenuItem.PerformClick()
         Assert.StartsWith("Version 4.67 ", about)
         f.ToolStripMenuItem6.PerformClick()
@@ -175,7 +142,7 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub AirportAirlineAndRunwayLookups()
-        Dim f As Form1 = Start(Cfg())
+        Dim f As Form1 = Start(Settings())
         Assert.Equal("#EHAM,52.3086,4.7639,", f.get_dest("EHAM"))
         Assert.True(String.IsNullOrEmpty(f.get_dest("ZZZZ")))
         Assert.Equal("LHR", f.get_iata("EGLL"))
@@ -200,7 +167,7 @@ Public Class ServiceTests
     <Fact>
     Public Sub TrafficFilter()
         Dim feed = File.ReadAllText(Path.Combine(Data, "c-feed.json"))
-        Dim f As Form1 = Start(Cfg())
+        Dim f As Form1 = Start(Settings())
         ' Light types, P types, gliders, A1 types and records without a flight are left out.
         f.add_lv9(feed, "LHR")
         Assert.Equal("BA432,LH905,FR1234", Rows(f.FlightsList, 6))
@@ -217,7 +184,7 @@ Public Class ServiceTests
         Assert.Equal("NO LIVE TRAFFIC", Rows(f.FlightsList, 8))
 
         ' En route (the flight is cruising): only aircraft above 1000 ft.
-        f = Start(Cfg(Path.Combine(Data, "c-cruise.log")))
+        f = Start(Settings(1, Path.Combine(Data, "c-cruise.log")))
         f.Button1.PerformClick()
         f.add_lv9(feed, "")
         Assert.Equal("LH905,FR1234", Rows(f.FlightsList, 6))
