@@ -404,8 +404,12 @@ err11:
     Private Sub PictureBox4_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox4.Paint
         If Not LegendBitmap Is Nothing Then e.Graphics.DrawImage(LegendBitmap, 0, 0)
     End Sub
-    Private Sub PictureBox6_Paint(sender As Object, e As PaintEventArgs)
+    Private Sub PictureBox6_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox6.Paint
         If Not _bitmapSix Is Nothing Then e.Graphics.DrawImage(_bitmapSix, 0, 0)
+    End Sub
+
+    Private Sub PictureBox8_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox8.Paint
+        If Not _bitmapEight Is Nothing Then e.Graphics.DrawImage(_bitmapEight, 0, 0)
     End Sub
 
     Sub cap(ByVal f As String)

@@ -185,7 +185,7 @@ Partial Public Class Form1
                     If c2 <> "" Then
                         Me.ArrivalList.Items.Add(c2)
                         ArrivalList.Items(i2).SubItems.Add(c1)
-                        ArrivalList.Items(i2).SubItems.Add(item.SubItems(7).Text)
+                        ArrivalList.Items(i2).SubItems.Add(item.SubItems(8).Text)
                         i2 = i2 + 1
                     End If
                 Else    ' end arr
@@ -195,7 +195,7 @@ Partial Public Class Form1
                         If c2 <> "" Then
                             Me.DepartureList.Items.Add(c2)
                             DepartureList.Items(i3).SubItems.Add(c1)
-                            DepartureList.Items(i3).SubItems.Add(item.SubItems(7).Text)
+                            DepartureList.Items(i3).SubItems.Add(item.SubItems(8).Text)
                             i3 = i3 + 1
                         End If
                     End If      ' end dep

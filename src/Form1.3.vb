@@ -139,6 +139,14 @@ Partial Public Class Form1
         get_lvcolumns(12)
         get_lvcolumns(8)
         plot_legend(1)
+        ' airports_dat is loaded before the command-line logs, as get_iata reads it for them.
+        pth = Application.StartupPath & "\system\aphp"
+        ' Dir returns "" when the file is missing, so airports_dat is loaded only if the file
+        ' exists.
+        If Dir(pth) <> "" And pth <> "" Then
+            airports_dat = loadtext(pth)
+
+        End If
         ' An argument is either "path" or "path=value". For example, "c:\x\a.log=B2" gives the
         ' path "c:\x\a.log" and taxiwaySign "B2". Only paths containing ".log" are loaded, each
         ' one as a new flight, and each is added to the recent-files menu.
@@ -170,13 +178,6 @@ Partial Public Class Form1
 
         If pth = "" Then
             If pth_lts = "" Then pth_lts = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\AppData\Roaming\fsltl-trafic-injector\logs\fsltl-traffic.log"
-
-        End If
-        pth = Application.StartupPath & "\system\aphp"
-        ' Dir returns "" when the file is missing, so airports_dat is loaded only if the file
-        ' exists.
-        If Dir(pth) <> "" And pth <> "" Then
-            airports_dat = loadtext(pth)
 
         End If
         ' When no GSX folder is set, it defaults to the current user's roaming profile path.

@@ -383,7 +383,7 @@ eek:
         Select Case aa
             Case 0, 2
                 If plat = 0 Or plon = 0 Then
-                    arr = Split(Label7.Text, " ")
+                    arr = Split(Replace(Label7.Text, ":", ": "), " ")
                 Else
                     If CheckBox9.Checked = 0 Then
                         Exit Sub
@@ -394,16 +394,16 @@ eek:
                 End If
                 icao = Button10.Text
             Case 3
-                arr = Split(Label6.Text, " ")
+                arr = Split(Replace(Label6.Text, ":", ": "), " ")
                 icao = Button2.Text
             Case 1
-                arr = Split(Label7.Text, " ")
+                arr = Split(Replace(Label7.Text, ":", ": "), " ")
                 icao = Button10.Text
                 cury = plat
                 curx = plon
                 enroute = 0
                 If plat = 0 Or plon = 0 Then
-                    arr = Split(Label6.Text, " ")
+                    arr = Split(Replace(Label6.Text, ":", ": "), " ")
                 Else
                     If CheckBox9.Checked = 0 Then
                         Exit Sub
@@ -416,7 +416,8 @@ eek:
 
         If aa = 0 Or aa = 2 Then
         Else
-            ' Label6 must hold at least two words; the second names both list headings.
+            ' The label, split after its colon, must hold at least two words; the second (the
+            ' airport) names both list headings.
             If UBound(arr) < 1 Then Exit Sub
             SetCursorWait()
             ShowNoPhoto()

@@ -1093,7 +1093,7 @@ Partial Class Form1
         'Label21
         '
         Me.Label21.AutoSize = True
-        Me.Label21.Location = New System.Drawing.Point(710, 0)
+        Me.Label21.Location = New System.Drawing.Point(710, 275)
         Me.Label21.Name = "Label21"
         Me.Label21.Size = New System.Drawing.Size(60, 13)
         Me.Label21.TabIndex = 6
@@ -1112,7 +1112,7 @@ Partial Class Form1
         'Label22
         '
         Me.Label22.AutoSize = True
-        Me.Label22.Location = New System.Drawing.Point(710, 275)
+        Me.Label22.Location = New System.Drawing.Point(710, 0)
         Me.Label22.Name = "Label22"
         Me.Label22.Size = New System.Drawing.Size(74, 13)
         Me.Label22.TabIndex = 8

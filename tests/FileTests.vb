@@ -85,6 +85,16 @@ Public Class FileTests
         f.ToolStripMenuItem7.PerformClick()
         Assert.Contains("say again", Rows(f.AtisList, 6))
         Assert.Equal(flight & "|" & crash & "||||||", Menus(f))
+        ' A path on the command line is loaded at start, with its airports in the map's highlight list.
+        Dim cmd = GetType(ApplicationServices.ConsoleApplicationBase).GetProperty("InternalCommandLine", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        cmd.SetValue(My.MyProject.Application, New ObjectModel.ReadOnlyCollection(Of String)({flight}))
+        Try
+            f = Start(Settings())
+        Finally
+            cmd.SetValue(My.MyProject.Application, Nothing)
+        End Try
+        Assert.Contains("say again", Rows(f.AtisList, 6))
+        Assert.Equal({"AMS", "LHR"}, {f.ComboBox2.Items(1), f.ComboBox2.Items(2)})
     End Sub
 
     <Fact>

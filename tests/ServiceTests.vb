@@ -32,6 +32,22 @@ Public Class ServiceTests
         ' The button holds the departure airport, whose flights fill the boards.
         Assert.Equal("EGLL", f.Button2.Text)
         Assert.Equal("BA432,EI155,BA429,LH905", Rows(f.ArrivalList, 0) & "," & Rows(f.DepartureList, 0))
+        ' "Departures EGLL" stands over ArrivalList (flights leaving), "Arrivals EGLL" over DepartureList.
+        Assert.Equal({"Departures EGLL", "Arrivals EGLL"}, {f.Label22.Text, f.Label21.Text})
+        Assert.InRange(f.ArrivalList.Top - f.Label22.Top, 1, 30)
+        Assert.InRange(f.DepartureList.Top - f.Label21.Top, 1, 30)
+        ' A click on a plane on the map shows its photo (G-EUUA), a click on that shows it large.
+        f.TabControl1.SelectedIndex = 11
+        Dim plane = planes().First(Function(m) CStr(m.Tag) = "G-EUUA")
+        f.GMapControl1.Position = plane.Position
+        f.GMapControl1.Zoom = 14
+        f.GMapControl1.Refresh()
+        Raise(f.GMapControl1, "OnMouseClick", Mouse(plane.LocalPosition.X + 5, plane.LocalPosition.Y + plane.Size.Height - 5))
+        Dim grey = Function(c As Control) MapTests.Shot(c).GetPixel(c.Width \ 2, c.Height \ 2) = Color.FromArgb(211, 211, 211)
+        Assert.True(grey(f.PictureBox6))
+        Raise(f.PictureBox6, "OnMouseDown", Mouse(2, 2))
+        Assert.True(f.PictureBox8.Visible AndAlso grey(f.PictureBox8))
+        f.TabControl1.SelectedIndex = 7
         Dim photo = Function(row As Integer)
                         f.FlightsList.SelectedItems.Clear()
                         f.FlightsList.Items(row).Selected = True
@@ -172,9 +188,9 @@ Public Class ServiceTests
         f.add_lv9(feed, "LHR")
         Assert.Equal("BA432,LH905,FR1234", Rows(f.FlightsList, 6))
         Assert.Equal("British Airways,Lufthansa,Ryanair", Rows(f.FlightsList, 8))
-        ' Boards of LHR: flight, the other airport's name, call sign.
-        Assert.Equal("BA432|Amsterdam Schiphol|BAW432", Rows(f.ArrivalList, -1))
-        Assert.Equal("LH905|Frankfurt|DLH905", Rows(f.DepartureList, -1))
+        ' Boards of LHR: flight, the other airport's name, airline.
+        Assert.Equal("BA432|Amsterdam Schiphol|British Airways", Rows(f.ArrivalList, -1))
+        Assert.Equal("LH905|Frankfurt|Lufthansa", Rows(f.DepartureList, -1))
         ' The departure or destination runway view shows every type.
         f.CheckBox7.Checked = True
         f.add_lv9(feed, "")
