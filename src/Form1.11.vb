@@ -16,7 +16,7 @@ Partial Public Class Form1
     Public Function get_cpdlc() As String
         On Error GoTo 1
         Dim coms As String()
-        If _logText.Contains(vbCrLf) Then coms = Split(_logText, vbCrLf) Else coms = Split(_logText, vbCr)
+        If _logText.Contains(vbCrLf) Then coms = Split(_logText, vbCrLf) Else coms = Split(_logText, vbLf)
 
         If UBound(coms) < 1 Then Exit Function
         Dim i, ii As Integer
@@ -323,6 +323,7 @@ err0:
         disable_timer()
         maptp = 3
         enroute = 0
+        _newFlight = True
         calc_route(3)
         plot_map(False)
     End Sub

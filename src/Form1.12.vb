@@ -817,8 +817,8 @@ err:
         End If
 
         Dim yy As Integer
-        ' After a search, only column 3 gets its background reset, and its text colour is copied
-        ' from column 1.
+        ' After a search, column 6 (the searched text) gets its background reset, and its text
+        ' colour is copied from column 1.
         If _searchActive = -1 Then
             AtisList.SelectedItems.Clear()
             _searchActive = False
@@ -826,7 +826,7 @@ err:
             With AtisList
 
                 For Each ss As ListViewItem In .Items
-                    For yy = 3 To 3
+                    For yy = 6 To 6
                         ss.SubItems(yy).BackColor = Color.FromArgb(49, 51, 56)
                         ss.SubItems(yy).ForeColor = ss.SubItems(1).ForeColor
                     Next

@@ -208,7 +208,9 @@ noo:
             ProgressBar1.Value = 0
             Exit Sub
         End If
-        ' _logData starts at the first coordinate marker, "lat:" or else "[time".
+        ' _logData starts at the first coordinate record, at its "[" where it has one ("[lat:" or
+        ' "[time"), so calc_route's Split on "[lat" keeps that first position.
+        If g > 1 AndAlso Mid(s, g - 1, 1) = "[" Then g -= 1
         _logData = Mid(s, g)
         SetCursorWait()
         s = Replace(s, vbCr, "")

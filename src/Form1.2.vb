@@ -21,6 +21,7 @@ Partial Public Class Form1
         ' file mid-run.
         If Timer1.Enabled = True Then disable_timer()
         _newFlight = True
+        callsign = ""
         lets_go(-1)
         ' Reset after the parse, so the next timer pass counts list items from zero.
         _lastListCount = 0

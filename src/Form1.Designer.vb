@@ -594,7 +594,6 @@ Partial Class Form1
         '
         Me.TabPage4.Controls.Add(Me.PictureBox2)
         Me.TabPage4.Controls.Add(Me.PictureBox3)
-        Me.TabPage4.Controls.Add(Me.GroupBox1)
         Me.TabPage4.Controls.Add(Me.RouteList)
         Me.TabPage4.Location = New System.Drawing.Point(4, 22)
         Me.TabPage4.Name = "TabPage4"
@@ -723,6 +722,7 @@ Partial Class Form1
         Me.TabPage12.Controls.Add(Me.Button6)
         Me.TabPage12.Controls.Add(Me.Label19)
         Me.TabPage12.Controls.Add(Me.PictureBox6)
+        Me.TabPage12.Controls.Add(Me.GroupBox1)
         Me.TabPage12.Location = New System.Drawing.Point(4, 22)
         Me.TabPage12.Name = "TabPage12"
         Me.TabPage12.Size = New System.Drawing.Size(1168, 698)
@@ -934,9 +934,9 @@ Partial Class Form1
         Me.GroupBox1.Controls.Add(Me.RadioButton3)
         Me.GroupBox1.Controls.Add(Me.RadioButton4)
         Me.GroupBox1.Controls.Add(Me.RadioButton5)
-        Me.GroupBox1.Location = New System.Drawing.Point(1015, 0)
+        Me.GroupBox1.Location = New System.Drawing.Point(870, 487)
         Me.GroupBox1.Name = "GroupBox1"
-        Me.GroupBox1.Size = New System.Drawing.Size(135, 100)
+        Me.GroupBox1.Size = New System.Drawing.Size(280, 36)
         Me.GroupBox1.TabIndex = 2
         Me.GroupBox1.Text = "Chart"
         '
@@ -944,7 +944,7 @@ Partial Class Form1
         '
         Me.RadioButton3.AutoSize = True
         Me.RadioButton3.Checked = True
-        Me.RadioButton3.Location = New System.Drawing.Point(10, 20)
+        Me.RadioButton3.Location = New System.Drawing.Point(10, 14)
         Me.RadioButton3.Name = "RadioButton3"
         Me.RadioButton3.Size = New System.Drawing.Size(108, 17)
         Me.RadioButton3.TabIndex = 0
@@ -955,7 +955,7 @@ Partial Class Form1
         'RadioButton4
         '
         Me.RadioButton4.AutoSize = True
-        Me.RadioButton4.Location = New System.Drawing.Point(10, 45)
+        Me.RadioButton4.Location = New System.Drawing.Point(120, 14)
         Me.RadioButton4.Name = "RadioButton4"
         Me.RadioButton4.Size = New System.Drawing.Size(73, 17)
         Me.RadioButton4.TabIndex = 1
@@ -965,7 +965,7 @@ Partial Class Form1
         'RadioButton5
         '
         Me.RadioButton5.AutoSize = True
-        Me.RadioButton5.Location = New System.Drawing.Point(10, 70)
+        Me.RadioButton5.Location = New System.Drawing.Point(200, 14)
         Me.RadioButton5.Name = "RadioButton5"
         Me.RadioButton5.Size = New System.Drawing.Size(60, 17)
         Me.RadioButton5.TabIndex = 2

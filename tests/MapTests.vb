@@ -28,15 +28,16 @@ Public Class MapTests
     Public Sub TrackColouredByAltitudeOrSpeedWithLegend()
         Dim f As Form1 = Scan("b-flight.log")
         Dim t As List(Of GMapRoute) = Track(f)
-        Assert.Equal(6, t.Count)
-        Assert.Equal({51.5, -0.3, 51.8, 0.3}, {t(1).Points(0).Lat, t(1).Points(0).Lng, t(1).Points(1).Lat, t(1).Points(1).Lng})
-        Assert.Equal(Color.FromArgb(54, 181, 228).ToArgb, t(1).Stroke.Color.ToArgb) ' 25000 ft
-        Assert.Equal(Color.Black.ToArgb, t(5).Stroke.Color.ToArgb) ' on the ground
+        Assert.Equal(7, t.Count) ' from the log's first position
+        Assert.Equal({51.47, -0.4543, 51.465, -0.49}, {t(0).Points(0).Lat, t(0).Points(0).Lng, t(0).Points(1).Lat, t(0).Points(1).Lng})
+        Assert.Equal({51.5, -0.3, 51.8, 0.3}, {t(2).Points(0).Lat, t(2).Points(0).Lng, t(2).Points(1).Lat, t(2).Points(1).Lng})
+        Assert.Equal(Color.FromArgb(54, 181, 228).ToArgb, t(2).Stroke.Color.ToArgb) ' 25000 ft
+        Assert.Equal(Color.Black.ToArgb, t(6).Stroke.Color.ToArgb) ' on the ground
         f.RadioButton2.Checked = True
         Raise(f.RadioButton2, "OnMouseUp", Mouse(3, 3))
         t = Track(f)
-        Assert.Equal(Color.FromArgb(209, 27, 255).ToArgb, t(1).Stroke.Color.ToArgb) ' 420 kt
-        Assert.Equal(Color.FromArgb(80, 237, 64).ToArgb, t(5).Stroke.Color.ToArgb) ' 20 kt
+        Assert.Equal(Color.FromArgb(209, 27, 255).ToArgb, t(2).Stroke.Color.ToArgb) ' 420 kt
+        Assert.Equal(Color.FromArgb(80, 237, 64).ToArgb, t(6).Stroke.Color.ToArgb) ' 20 kt
         Assert.Equal(Color.DarkMagenta.ToArgb, Shot(f.PictureBox4).GetPixel(20, 8).ToArgb) ' legend: 500+ kt
     End Sub
 
@@ -50,7 +51,7 @@ Public Class MapTests
         Assert.Equal(Color.FromArgb(0, 120, 215).ToArgb, f.RouteList.Items(6).BackColor.ToArgb)
         Assert.Equal(Color.White, f.RouteList.Items(5).BackColor)
         f.CheckBox3.Checked = True ' altitude labels
-        Assert.Equal(7, f.GMapControl1.Overlays(0).Markers.OfType(Of GMapMarkerText).Count)
+        Assert.Equal(8, f.GMapControl1.Overlays(0).Markers.OfType(Of GMapMarkerText).Count)
         f.RouteList.Items(3).Selected = True
         Raise(f.RouteList, "OnMouseClick", Mouse(5, 5))
         Dim red As GMapMarker = f.GMapControl1.Overlays(0).Markers.Single(Function(k) k.Size.Width = 16)
@@ -80,9 +81,11 @@ Public Class MapTests
         Assert.Equal({52.3622, 4.7119}, {rw(1).Lat, rw(1).Lng})
         Assert.InRange(rw(0).Lat, 52.8, 52.82)
         Assert.Equal("R:1°", f.Label28.Text)
-        f.Button3.PerformClick() ' Departure: the track up to the climb
+        f.Button3.PerformClick() ' Departure: the track up to the climb, zoomed in on it
         Assert.Equal("Departure", f.Label24.Text)
-        Assert.Equal(51.5, Track(f).Single.Points(1).Lat)
+        Assert.Equal({51.47, 51.5}, {Track(f).First.Points(0).Lat, Track(f).Last.Points(1).Lat})
+        Assert.Equal(12.0, g.Zoom)
+        Assert.InRange(g.Position.Lat, 51.47, 51.5)
     End Sub
 
     <Fact>
@@ -106,13 +109,19 @@ Public Class MapTests
         For Each pb As PictureBox In {f.PictureBox2, f.PictureBox1, f.PictureBox3}
             Assert.InRange(Ink(pb), 500, Integer.MaxValue)
         Next
+        ' The chart modes stand on the Map tab; the Route tab always draws the whole flight.
+        Assert.Same(f.TabPage12, f.GroupBox1.Parent)
+        ShowTab(f, 11)
         f.RadioButton4.Checked = True ' descent only
         Raise(f.RadioButton4, "OnMouseUp", Mouse(3, 3))
         Assert.Equal("52.2000,4.0000,10000,280#52.2800,4.6000,3000,180#52.3000,4.7000,0,20#", Fld(f, "whbat"))
         Assert.InRange(Ink(f.PictureBox2), 500, Integer.MaxValue)
         f.RadioButton5.Checked = True ' up to the climb
         Raise(f.RadioButton5, "OnMouseUp", Mouse(3, 3))
-        Assert.Equal("51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#", Fld(f, "whbat"))
+        Assert.Equal("51.4700,-0.4543,80,0#51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#", Fld(f, "whbat"))
+        ShowTab(f, 3) ' a scan from the Route tab draws the whole flight, whatever the mode
+        f.Button1.PerformClick()
+        Assert.StartsWith("51.4700,-0.4543,80,0#51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#51.8000", Fld(f, "whbat"))
         Raise(f.PictureBox2, "OnClick", EventArgs.Empty)
         Assert.Equal(11, f.TabControl1.SelectedIndex)
     End Sub

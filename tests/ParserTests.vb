@@ -40,10 +40,10 @@ Public Class ParserTests
     <Fact>
     Public Sub RouteRecordsHoldPositionLevelSpeedTimeAndInstruction()
         Dim f As Form1 = Scan("b-flight.log")
-        Assert.Equal("51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#51.8000,0.3000,25000,420#52.1000,3.2000,25000,430#52.2000,4.0000,10000,280#52.2800,4.6000,3000,180#52.3000,4.7000,0,20#", Fld(f, "whbat"))
+        Assert.Equal("51.4700,-0.4543,80,0#51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#51.8000,0.3000,25000,420#52.1000,3.2000,25000,430#52.2000,4.0000,10000,280#52.2800,4.6000,3000,180#52.3000,4.7000,0,20#", Fld(f, "whbat"))
         Dim w() As String = Split(Fld(f, "wpbat"), "#")
-        Assert.Equal(8, w.Length)
-        Dim r() As String = Split(w(3), "£")
+        Assert.Equal(9, w.Length)
+        Dim r() As String = Split(w(4), "£")
         Assert.Equal({"52.1000", "3.2000", "25000", "430"}, r.Take(4).ToArray)
         Assert.StartsWith("104500", r(4))
         Assert.Equal("Speedbird 123, descend to FL100.", Trim(r(5)))
@@ -87,6 +87,11 @@ Public Class ParserTests
             Assert.Equal(Color.Yellow, hit)
             Assert.NotEqual(Color.Yellow, t.Lv.Items(3).SubItems(t.Col).BackColor)
         Next
+        ' A click on the ATC list after a search clears the searched column, not the time's.
+        Dim time As Color = f.AtisList.Items(4).SubItems(3).BackColor
+        Raise(f.AtisList, "OnMouseDown", Mouse(2, 2))
+        Assert.NotEqual(Color.Yellow, f.AtisList.Items(4).SubItems(6).BackColor)
+        Assert.Equal(time, f.AtisList.Items(4).SubItems(3).BackColor)
         For Each t In {New With {.Tab = 1, .Lv = f.AtisList, .Col = 6}, New With {.Tab = 3, .Lv = f.RouteList, .Col = 4}}
             ShowTab(f, t.Tab)
             f.Button5.PerformClick()
