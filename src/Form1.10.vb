@@ -43,7 +43,7 @@ Partial Public Class Form1
             s = Replace(s, "= ", "=")
             ' Bracketed sections are stripped one at a time, re-searching from the start after
             ' each removal. Cutting stops at the first section whose text contains "gate",
-            ' "parking" or "none", so only the selected spot's keys remain.
+            ' "parking", "ramp" or "none", so only the selected spot's keys remain.
             Do
                 d = InStr(s, "[")
                 If d > 0 Then
@@ -59,6 +59,10 @@ Partial Public Class Form1
                             Exit Do
                         End If
                         If InStr(tx1, "none") > 0 Then
+                            s = s.Substring(0, d - 1)
+                            Exit Do
+                        End If
+                        If InStr(tx1, "ramp") > 0 Then
                             s = s.Substring(0, d - 1)
                             Exit Do
                         End If
@@ -177,7 +181,10 @@ Partial Public Class Form1
         ' with .txt.
         pth = Application.StartupPath & "\system\1.txt"
         savetext(pth, s)
-        Process.Start(pth)
+        Try
+            Process.Start(pth)
+        Catch ex As Exception
+        End Try
 
     End Sub
 

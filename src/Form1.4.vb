@@ -115,7 +115,10 @@ Partial Public Class Form1
             ' 6 is the Yes answer of the message box.
             If res = 6 Then
                 url = "https://www.flightsimtools.example/osm/taltarex.html"
-                Process.Start(url)
+                Try
+                    Process.Start(url)
+                Catch ex As Exception
+                End Try
             End If
         Else
             If aa Then MsgBox("You have the latest version.")

@@ -509,6 +509,7 @@ Partial Class Form1
         '
         'ComboBox1
         '
+        Me.ComboBox1.Enabled = False
         Me.ComboBox1.FormattingEnabled = True
         Me.ComboBox1.Location = New System.Drawing.Point(976, 33)
         Me.ComboBox1.Name = "ComboBox1"
@@ -517,6 +518,7 @@ Partial Class Form1
         '
         'Button8
         '
+        Me.Button8.Enabled = False
         Me.Button8.Location = New System.Drawing.Point(1086, 31)
         Me.Button8.Name = "Button8"
         Me.Button8.Size = New System.Drawing.Size(100, 25)

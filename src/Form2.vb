@@ -20,7 +20,8 @@ Public Class Form2
         archpth = Trim(TextBox3.Text)
         gsxpth = Trim(TextBox4.Text)
         shwtimer = CheckBox1.Checked
-        mls = dec_(TextBox5.Text)
+        ' A radius that is not a number keeps the one before.
+        If IsNumeric(TextBox5.Text) Then mls = dec_(TextBox5.Text)
         ' savedat reads the radius back from the map tab's box.
         Form1.TextBox10.Text = mls
         Me.Close()

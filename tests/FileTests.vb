@@ -30,14 +30,6 @@ Public Class FileTests
         Return String.Join("|", f.ToolStripMenuItem1.DropDownItems.Cast(Of ToolStripItem).Take(8).Select(Function(m) m.Text))
     End Function
 
-    ''' <summary>Runs a, whose last step (Process.Start of the text file, no Try) throws under mono.</summary>
-    Private Shared Sub Opening(a As Action)
-        Try
-            a()
-        Catch ex As ComponentModel.Win32Exception
-        End Try
-    End Sub
-
     Private Function Tmp(name As String) As String
         Return Path.Combine(dir, name)
     End Function
@@ -120,7 +112,10 @@ Public Class FileTests
     Public Sub Job5_TimerRereadsTheLogUntilStopped()
         Dim log As String = Tmp("player.log")
         File.Copy(flight, log)
-        Dim f As Form1 = Start(Settings(1, log, 17, 1))
+        ' A first start without settings leaves the timer off until Options allows it.
+        Dim f As Form1 = Start()
+        Assert.False(f.Button8.Enabled Or f.ComboBox1.Enabled)
+        f = Start(Settings(1, log, 17, 1))
         f.Button1.PerformClick()
         f.ComboBox1.Text = "15 sec"
         f.Button8.PerformClick()
@@ -171,7 +166,7 @@ Public Class FileTests
         File.Delete(Sys("1.txt"))
         f.CurrentLogToolStripMenuItem.PerformClick()
         Assert.Contains("error dialog", File.ReadAllText(Sys("currentlog_error.txt")))
-        Opening(AddressOf f.SeeAllErrorsToolStripMenuItem.PerformClick)
+        f.SeeAllErrorsToolStripMenuItem.PerformClick() ' the text file's handler fails here; the window stays
         Assert.Contains("NullReferenceException", File.ReadAllText(Sys("1.txt")))
         f.ToolStripMenuItem5.PerformClick()
         Assert.Equal(File.ReadAllText(crash), File.ReadAllText(Sys("1.txt")))
@@ -206,10 +201,18 @@ Public Class FileTests
                         End Sub)
         f.OptionsToolStripMenuItem.PerformClick()
         Assert.Equal("newpilot", simb)
+        ' OK with a radius that is not a number keeps the radius and stores the rest.
+        OnForm("Form2", Sub(fm)
+                            DirectCast(fm, Form2).TextBox2.Text = "newpilot2"
+                            DirectCast(fm, Form2).TextBox5.Text = "abc"
+                            DirectCast(fm, Form2).Button1.PerformClick()
+                        End Sub)
+        f.OptionsToolStripMenuItem.PerformClick()
+        Assert.Equal("newpilot2|15", simb & "|" & mls)
         f.Close()
         pthbatc = "" : simb = "" : archpth = "" : gsxpth = "" : mls = 9 : shwtimer = False
         f = Start(File.ReadAllText(dat))
-        Assert.Equal(crash & "|newpilot|/arch|/gsx|15|True", String.Join("|", {pthbatc, simb, archpth, gsxpth, mls, shwtimer}))
+        Assert.Equal(crash & "|newpilot2|/arch|/gsx|15|True", String.Join("|", {pthbatc, simb, archpth, gsxpth, mls, shwtimer}))
         Assert.True(f.Button8.Enabled)
     End Sub
 
@@ -277,7 +280,7 @@ Public Class FileTests
         f.get_errors(other, 0)
         Assert.Equal("Crash at 11:00" & vbCrLf, File.ReadAllText(Sys("currentlog_error.txt")))
         f.parse_log(crash, 0)
-        Opening(AddressOf f.all_errors)
+        f.all_errors()
         Assert.Equal("Showing error dialog: speech service stopped" & vbCrLf & "NullReferenceException: Object reference not set" & vbCrLf, File.ReadAllText(Sys("1.txt")))
         f.parse_log(flight, 0)
         f.all_errors()

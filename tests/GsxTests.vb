@@ -51,6 +51,13 @@ Public Class GsxTests
         Raise(f.ListBox3, "OnMouseDown", Mouse(2, 2))
         Assert.Equal("Gate B 32", title)
         Assert.Equal(String.Join(vbCrLf, "pos=51.47102 -0.48830", "parkingsystem=SafedockT2", "hasjetway=1", "pushback=3 (Left & Right)", "pushbacklabels=Left | Right", ""), text)
+        ' A spot followed by a ramp section lists its own keys alone.
+        OnForm("Form3", Sub(fm)
+                            text = DirectCast(fm, Form3).ConfigTextBox.Text
+                            fm.Close()
+                        End Sub)
+        Raise(f.ListBox3, "OnMouseDown", Mouse(2, f.ListBox3.GetItemRectangle(1).Y + 2))
+        Assert.Equal(String.Join(vbCrLf, "parkingsystem=Marshaller", "hasjetway=1", ""), text)
         Raise(f.ListBox1, "OnMouseDoubleClick", Mouse(2, 2))
         ' Both the dialog's Open Config File and the double-click open the profile in Notepad.
         Dim want = "NOTEPAD.EXE " & Path.Combine(Data, "c-gsx") & "\EGLL-lhr.ini"

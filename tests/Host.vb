@@ -4,6 +4,8 @@
 ''' </summary>
 Public Module Host
     Public Messages As New List(Of String)
+    ''' <summary>The button that answers the message boxes ("Yes", say); Nothing closes them.</summary>
+    Public Press As String
     Public ReadOnly Data As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data")
     Private WithEvents closer As Timer
     Private ReadOnly waiting As New List(Of Timer)
@@ -19,6 +21,7 @@ Public Module Host
 
     Public Function Start(Optional settings As String = Nothing) As Form1
         Messages.Clear()
+        Press = Nothing
         waiting.ForEach(Sub(t) t.Stop())
         waiting.Clear()
         Dim dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS")
@@ -70,7 +73,8 @@ Public Module Host
         For Each fm As Form In Application.OpenForms.Cast(Of Form).ToList
             If fm.GetType.Name = "MessageBoxForm" Then
                 Messages.Add(fm.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(fm))
-                fm.Close()
+                Dim b As Button = fm.Controls.OfType(Of Button).FirstOrDefault(Function(x) x.Text.Replace("&", "") = Press)
+                If b Is Nothing Then fm.Close() Else b.PerformClick()
             End If
         Next
     End Sub

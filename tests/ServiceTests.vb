@@ -127,8 +127,10 @@ Public Class ServiceTests
                          End Sub)
         f.AboutToolStripMenuItem.PerformClick()
         Assert.StartsWith("Version 4.67 ", about)
+        Press = "Yes" ' the download page's browser fails here; the window stays
         f.ToolStripMenuItem6.PerformClick()
         Assert.Equal({"Update is available:4.70" & vbCrLf & vbCrLf & "Download update?"}, Messages)
+        Assert.True(f.Visible)
 
         ' STUB_SERVER is read once a process, so this test runs again in a process of its own for the
         ' same-version case, against a second server whose version.txt says 4.67.
