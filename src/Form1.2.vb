@@ -22,6 +22,7 @@ Partial Public Class Form1
         If Timer1.Enabled = True Then disable_timer()
         _newFlight = True
         callsign = ""
+        loglength = 0
         lets_go(-1)
         ' Reset after the parse, so the next timer pass counts list items from zero.
         _lastListCount = 0

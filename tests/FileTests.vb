@@ -62,15 +62,16 @@ Public Class FileTests
         Assert.Contains("Heathrow information Alpha", f.RichTextOutput.Text)
         Assert.Equal("KL1234", f.AllFlightsList.Items(0).SubItems(1).Text)
         Assert.True(f.GMapControl1.Overlays.Count > 0)
-        ' A log's CPDLC messages; Scan after another flight's log lists the rows of a fresh scan.
+        ' A log's CPDLC messages; Scan after another flight's log lists the rows of a fresh scan (ATC and route).
         f = Start(Settings(1, Path.Combine(Data, "a-klm.log"), 2, flight))
         f.Button1.PerformClick()
         Assert.Equal(" CLIMB TO FL200, WILCO", Rows(f.ItemListView, 2))
-        Dim fresh As String = Rows(f.AtisList, -1)
+        Dim fresh As String = Rows(f.AtisList, -1), route As String = Rows(f.RouteList, -1)
         f.Men1ToolStripMenuItem.PerformClick()
         f.Button1.PerformClick()
         Assert.Equal(3, f.AtisList.Items.Count)
         Assert.Equal(fresh, Rows(f.AtisList, -1))
+        Assert.Equal(route, Rows(f.RouteList, -1))
     End Sub
 
     <Fact>
