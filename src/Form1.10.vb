@@ -67,6 +67,8 @@ Partial Public Class Form1
                             Exit Do
                         End If
                         s = Replace(s, tx1, "")
+                    Else
+                        Exit Do
                     End If
                 Else
                     Exit Do

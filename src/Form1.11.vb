@@ -149,11 +149,12 @@ err0:
         Dim p As String = ""
         Dim n As String = ""
         rn = rn.Replace("R", "").Replace("L", "").Replace("C", "")
+        n = rn
         Dim src As String = Application.StartupPath & "\system\apY24"
         Dim str As String = ""
-        If rn.Contains("R") Then p = "R"
-        If rn.Contains("L") Then p = "L"
-        If rn.Contains("C") Then p = "C"
+        If coms(2).Contains("R") Then p = "R"
+        If coms(2).Contains("L") Then p = "L"
+        If coms(2).Contains("C") Then p = "C"
 
         Dim coms2() As String
         ' LTFM has its own "#"-separated file with runway, heading, then lat and lon in fields 3
@@ -166,7 +167,6 @@ err0:
             For i = 1 To UBound(coms2)
                 coms = Split(coms2(i), ",")
                 If coms(0) = rn Then
-                    MsgBox(coms(1))
                     _runwayHeading2 = dec_(coms(1))
                     get_ap_latlon = nocoms(coms(3)) & "/" & nocoms(coms(4))
                     Exit For
@@ -230,13 +230,14 @@ err0:
                 End If
             Next
             If ii = -1 Then Exit Do
-            ' At most three passes: the second and third rewrite coms(2) and search again, and
-            ' after the third the loop ends whether or not a record matched.
+            ' At most three passes: the second and third search the runways one below and one
+            ' above, with the same side letter, and after the third the loop ends whether or not a
+            ' record matched.
             If ii = 1 Then
-                coms(2) = (dec_(n) + 1).ToString & p
+                coms(2) = (dec_(n) + 1).ToString("00") & p
                 ii = -1
             Else
-                coms(2) = (dec_(n) - 1).ToString & p
+                coms(2) = (dec_(n) - 1).ToString("00") & p
                 ii = 1
             End If
         Loop

@@ -276,7 +276,6 @@ Partial Public Class Form1
 
                         End If
 
-                        MsgBox(wpbat)
 
 
                     End If
@@ -630,9 +629,9 @@ err:
                             RouteList.Items(y).SubItems.Add("---")
                         End If
 
-                    End If
+                        y += 1
 
-                    y += 1
+                    End If
 
                 End If
             Next

@@ -95,7 +95,7 @@ Partial Public Class Form1
             If f2 = 0 Then f2 = InStr(tt2, "lat")
             If d2 > 0 Then
 
-                tt2 = tt2.Substring(0, f2 - 1)
+                If f2 > 0 Then tt2 = tt2.Substring(0, f2 - 1)
                 f2 = InStrRev(tt2, "frequency")
                 If b2 > 0 Then
 
@@ -286,7 +286,6 @@ Partial Public Class Form1
                         If b2 > 0 Then
                             cl2 = -1
                             L1 = True
-                            z(a_) = Mid(z(a_), b2 + 6)
                         End If
 
                         ' A blanked line is skipped by the empty check further down and yields no
@@ -362,8 +361,6 @@ Partial Public Class Form1
                                 cl2 = -1
 
                             End If
-
-                            If InStr(lr, "ai processed") > 0 Then MsgBox(lr)
 
                             ' And binds tighter than Or, so this reads as (raw line followed by a
                             ' processed line) or (speech line containing "ai proces" while cl2 is

@@ -82,9 +82,10 @@ Partial Public Class Form1
         If n > 0 Then
             s = Mid(s, n)
             ss = Split(s, " ")
-            ' ss(1) is the word right after the keyword, so "via alpha bravo" gives "via ALPHA".
-            ' Any aa other than 0 searches for "direct".
-            c = action + " " + UCase(ss(1))
+            ' ss(1) is the word right after the keyword, so "via alpha bravo" gives "via ALPHA";
+            ' with no word after it the result stays empty. Any aa other than 0 searches for
+            ' "direct".
+            If UBound(ss) > 0 Then c = action + " " + UCase(ss(1))
         End If
         Return (c)
     End Function
@@ -235,7 +236,7 @@ out:
         End If
 
         If InStr(ss, "expect") > 0 Then
-            If IsAtcFacility(a(1)) = False Then
+            If UBound(a) < 1 OrElse IsAtcFacility(a(1)) = False Then
                 ii = 0
                 GoTo out
             End If
@@ -247,7 +248,7 @@ out:
         If InStr(ss, "through FL") > 0 Or InStr(ss, "for FL") > 0 Then i1 = 1
         If InStr(ss, "Pushb") > 0 Then i1 = 1
         If InStr(ss, "Runw") > 0 Or InStr(ss, "Turn") > 0 Then i1 = 1
-        If ss.Substring(0, 4) = "Gate" Or ss.Substring(0, 4) = "Ramp" Then i1 = 1
+        If Mid(ss, 1, 4) = "Gate" Or Mid(ss, 1, 4) = "Ramp" Then i1 = 1
         If InStr(ss, "Over to") > 0 Then i1 = 1
         If InStr(ss, "Exit ") > 0 Then i1 = 1
         If InStr(ss, "taxi for departure") > 0 Then i1 = 1
@@ -258,7 +259,7 @@ out:
         If InStr(ss, "Descend") > 0 Or InStr(ss, "Climb") > 0 Then i1 = 1
         If InStr(ss, "descending") > 0 Or InStr(ss, "climbing") > 0 Then i1 = 1
         If InStr(ss, "IFR to") > 0 Then i1 = 1
-        If ss.Substring(0, 5) = "Conta" Then i1 = 1
+        If Mid(ss, 1, 5) = "Conta" Then i1 = 1
         ' The result is 1 when any keyword matches or the last field passes has_numbers, and
         ' otherwise 0.
         If i1 = 0 Then

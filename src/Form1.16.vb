@@ -242,7 +242,7 @@ aa:
             ' get the index of the text, starts at 0
             Dim i = rtb.Text.IndexOf(textToFind, s, StringComparison.OrdinalIgnoreCase)
             ' if we reach the end
-            If i = -1 Then Exit While
+            If i = -1 Or textToFind = "" Then Exit While
             ' Found then select it, for clarity we will split the statements
             rtb.[Select](i, textToFind.Length)
             ' set the foreground

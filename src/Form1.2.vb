@@ -71,7 +71,9 @@ Partial Public Class Form1
             SetCursorDefault()
 
         Catch ex As Exception
-
+            SetCursorDefault()
+            MsgBox("Error: " & ex.Message)
+            lets_go = False
         End Try
     End Function
 
@@ -456,7 +458,8 @@ Partial Public Class Form1
             If AtisList.Items.Count = 0 Then Exit Sub
 
         End If
-        ' On a cancelled dialog, path is still empty and is passed on as an empty entry.
+        ' A cancelled dialog leaves path empty and the recent list as it was.
+        If path = "" Then Exit Sub
         sort_menu(path)
         updatemenus()
 
@@ -622,7 +625,9 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
-
+            SetCursorDefault()
+            updatemenus()
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 

@@ -74,7 +74,7 @@ Partial Public Class Form1
             ' it is the second word.
             sarr = Split(s1, " ")
             If sarr(UBound(sarr)) = callsign Then res = True
-            If sarr(1) = callsign Then
+            If UBound(sarr) > 0 AndAlso sarr(1) = callsign Then
                 res = False
                 MsgBox("Chk first " + s1)
             End If
@@ -105,7 +105,14 @@ Partial Public Class Form1
         Application.DoEvents()
         objhttp.Open("GET", url, False)
         Application.DoEvents()
-        objhttp.send()
+        Try
+            objhttp.send()
+            If objhttp.Status <> 200 Then Throw New Exception("the server answered " & objhttp.Status)
+        Catch ex As Exception
+            SetCursorDefault()
+            MsgBox("Error: " & ex.Message)
+            Return lin
+        End Try
 
         Application.DoEvents()
         vn = objhttp.responseText

@@ -59,7 +59,8 @@ Partial Public Class Form1
                 colr = False
                 cols = Split(coms(x), Chr(9))
                 ' y must equal the index of the item just added. It starts at 0, so the list has
-                ' to be empty before the loop.
+                ' to be empty before the loop, and it follows the item count, so a blank line that
+                ' adds no item does not move it.
                 .Items.Add(cols(1))
                 ' Per-subitem ForeColor is only shown while this is False.
                 .Items(y).UseItemStyleForSubItems = False
@@ -197,7 +198,7 @@ Partial Public Class Form1
                     ui = ui + 1
                 End If
 
-                s = LCase(.Items(y).SubItems(6).Text)
+                s = LCase(.Items(y).SubItems(4).Text)
                 If InStr(s, "clear to land") > 0 Then
                     atc2 = True
                 End If
@@ -226,7 +227,7 @@ Partial Public Class Form1
 
                 End If
 
-                y = y + 1
+                y = .Items.Count
             Next
         End With
         add_lv4()

@@ -271,11 +271,10 @@ Partial Public Class Form1
                                     PictureBox5.Height = _backgroundBitmap.Height * sca
                                     PictureBox5.Refresh()
                                 Case 1
-                                    m = bc.Width / PictureBox5.Width
+                                    m = bc.Width / PictureBox6.Width
                                     If m = 0 Then m = 1
                                     mm = bc.Height / m
                                     _bitmapSix = New Bitmap(PictureBox6.Width, mm, Me.CreateGraphics())
-                                    _bitmapSix = New Bitmap(PictureBox6.Width, PictureBox6.Height)
                                     Dim oGraphic2 As Graphics = Graphics.FromImage(_bitmapSix)
                                     Dim sca As Single = PictureBox6.Width / _bitmapSix.Width
                                     oGraphic2.DrawImage(System.Drawing.Image.FromStream(ms), New Rectangle(0, 0, _bitmapSix.Width * sca,

@@ -582,6 +582,7 @@ nogsx:
             MsgBox("oops")
         Else
             m2 = Split(splt(1), "parkingsystem")
+            If UBound(m2) = 0 Then Exit Function
             i = InStr(m2(1), vbCrLf)
             If i > 0 Then
                 m2(1) = m2(1).Substring(0, i - 1)

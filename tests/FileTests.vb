@@ -122,9 +122,11 @@ Public Class FileTests
         f.Button8.PerformClick()
         Assert.True(f.Timer1.Enabled)
         Assert.Equal(15000, f.Timer1.Interval)
-        File.AppendAllText(log, "[lat: 52.3100, lon: 4.7600, alt: 0, hdg: 90, spd: 5, time: Monday 11:30:00, lastfix: none]" & vbCrLf & "[Instruction] Speedbird 123, contact Schiphol Ground 121.800." & vbCrLf)
+        ' A set-frequency line with no position after it does not stop the timer.
+        File.AppendAllText(log, "[lat: 52.3100, lon: 4.7600, alt: 0, hdg: 90, spd: 5, time: Monday 11:30:00, lastfix: none]" & vbCrLf & "[Instruction] Speedbird 123, contact Schiphol Ground 121.800." & vbCrLf & "[Radio] SetFrequency 121800000" & vbCrLf)
         GetType(Form1).GetMethod("Timer1_Tick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, {f.Timer1, EventArgs.Empty})
         Assert.Contains("Schiphol Ground", Rows(f.AtisList, 6))
+        Assert.True(f.Timer1.Enabled)
         f.Button8.PerformClick()
         Assert.False(f.Timer1.Enabled)
         f.Button8.PerformClick()
@@ -262,11 +264,13 @@ Public Class FileTests
     Public Sub Rule_RecentEntryWithoutLogIsImportedAsList()
         Dim f As Form1 = Start(Settings(2, Path.Combine(Data, "a-list.txt")))
         f.Men1ToolStripMenuItem.PerformClick()
-        Assert.Equal("Speedbird 123, climb FL050,Say again,Wilco,Stop immediately", Rows(f.AtisList, 4))
+        ' A blank line adds no row; after the welcome row a taxi route goes to the arrival box.
+        Assert.Equal("Speedbird 123, climb FL050,Say again,Wilco,Stop immediately,Welcome to Amsterdam, Speedbird 123,taxi via A5 to gate D4", Rows(f.AtisList, 4))
+        Assert.EndsWith("taxi via A5 to gate D4", f.TextBox6.Text)
         Assert.Equal(Color.Yellow, f.AtisList.Items(0).SubItems(4).ForeColor)
         Assert.Equal(Color.Orange, f.AtisList.Items(1).SubItems(4).ForeColor)
         Assert.Equal(Color.OrangeRed, f.AtisList.Items(3).SubItems(4).ForeColor)
-        Assert.Equal(3, f.ContactList.Items.Count)
+        Assert.Equal(5, f.ContactList.Items.Count)
         Assert.Equal("EGLL|EHAM", String.Join("|", f.ListBox4.Items.Cast(Of String)))
     End Sub
 

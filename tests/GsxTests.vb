@@ -36,7 +36,7 @@ Public Class GsxTests
         Assert.Equal({"EGLL-lhr.ini"}, f.ListBox1.Items.Cast(Of String))
         f.ListBox1.SelectedIndex = 0
         Raise(f.ListBox1, "OnMouseDown", Mouse(2, 2))
-        Assert.Equal({"Gate B 32: SafedockT2", "Parking 12: marshaller (jetway)", "ramp 5B: marshaller "}, f.ListBox3.Items.Cast(Of String))
+        Assert.Equal({"Gate B 32: SafedockT2", "Parking 12: marshaller (jetway)", "ramp 5B: marshaller ", "Gate C 1:"}, f.ListBox3.Items.Cast(Of String))
 
         Dim opened = Path.GetTempFileName()
         Environment.SetEnvironmentVariable("STUB_OPEN_LOG", opened)
@@ -58,6 +58,13 @@ Public Class GsxTests
                         End Sub)
         Raise(f.ListBox3, "OnMouseDown", Mouse(2, f.ListBox3.GetItemRectangle(1).Y + 2))
         Assert.Equal(String.Join(vbCrLf, "parkingsystem=Marshaller", "hasjetway=1", ""), text)
+        ' The last spot has no parkingsystem key, and a "[" in its value that never closes.
+        OnForm("Form3", Sub(fm)
+                            text = DirectCast(fm, Form3).ConfigTextBox.Text
+                            fm.Close()
+                        End Sub)
+        Raise(f.ListBox3, "OnMouseDown", Mouse(2, f.ListBox3.GetItemRectangle(3).Y + 2))
+        Assert.Equal("info=[C1" & vbCrLf, text)
         Raise(f.ListBox1, "OnMouseDoubleClick", Mouse(2, 2))
         ' Both the dialog's Open Config File and the double-click open the profile in Notepad.
         Dim want = "NOTEPAD.EXE " & Path.Combine(Data, "c-gsx") & "\EGLL-lhr.ini"

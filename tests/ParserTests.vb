@@ -47,6 +47,20 @@ Public Class ParserTests
         Assert.Equal({"52.1000", "3.2000", "25000", "430"}, r.Take(4).ToArray)
         Assert.StartsWith("104500", r(4))
         Assert.Equal("Speedbird 123, descend to FL100.", Trim(r(5)))
+        ' The "[time" layout, without "lat" labels, gives its records with no message box.
+        f = Scan("b-time.log")
+        Assert.Equal(" 51.4700,  -0.4543,  80,0# 51.5500,  -0.2000,  10000,290#", Fld(f, "whbat"))
+        Assert.Empty(Messages)
+    End Sub
+
+    <Fact>
+    Public Sub InputAndAiLinesAndAtisWithTwoSpaces()
+        ' An "input:" line keeps its whole text, an AI-processed line opens no message box, and an
+        ' ATIS "information" followed by two spaces is shown (its empty letter is not searched for ever).
+        Dim f As Form1 = Scan("b-input.log")
+        Assert.Equal(" Request departure, Speedbird 123", f.AtisList.Items(1).SubItems(6).Text)
+        Assert.Empty(Messages)
+        Assert.Contains("information  Alpha. Runway 27R", f.RichTextOutput.Text)
     End Sub
 
     <Fact>
@@ -62,6 +76,8 @@ Public Class ParserTests
         Assert.Equal("10:00:00", f.get_time("[lat: 51.47, lon: -0.45, alt: 80, time: Monday 10:00:00, lastfix: none]"))
         Assert.Equal("10:00:00", f.get_time("time: Monday 10:00:00]"))
         Assert.Equal("10:05:00", f.get_time("Mon 12 10:05:00, x"))
+        Assert.Equal("via ALPHA", f.get_via("taxi via alpha bravo", 0))
+        Assert.Equal("", f.get_via("cleared taxi via", 0))
     End Sub
 
     <Fact>
@@ -72,6 +88,10 @@ Public Class ParserTests
         Assert.Equal("Speedbird 123 Heavy.", f.parse_call("Descend to FL120, Speedbird 123 Heavy.", 0))
         Assert.Equal("ATC cont", f.parse_call("Speedbird 123, contact London Control 127.425.", 0))
         Assert.Equal("ATC trn", f.parse_call("Speedbird 123, turn left heading 090.", 0))
+        ' Pilot or ATC on short texts and on "expect" with one field; a one-word call sign alone.
+        Assert.Equal({0, 1, 0}, {f.is_pilot("Go"), f.is_pilot("Ramp"), f.is_pilot("expect runway 27")})
+        GetType(Form1).GetField("callsign", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(f, "BAW123")
+        Assert.True(f.chk_copil("BAW123"))
     End Sub
 
     <Fact>

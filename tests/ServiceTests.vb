@@ -45,6 +45,7 @@ Public Class ServiceTests
         Raise(f.GMapControl1, "OnMouseClick", Mouse(plane.LocalPosition.X + 5, plane.LocalPosition.Y + plane.Size.Height - 5))
         Dim grey = Function(c As Control) MapTests.Shot(c).GetPixel(c.Width \ 2, c.Height \ 2) = Color.FromArgb(211, 211, 211)
         Assert.True(grey(f.PictureBox6))
+        Assert.Equal(f.PictureBox6.Width * 100 \ 160, f.PictureBox6.Height)
         Raise(f.PictureBox6, "OnMouseDown", Mouse(2, 2))
         Assert.True(f.PictureBox8.Visible AndAlso grey(f.PictureBox8))
         f.TabControl1.SelectedIndex = 7
@@ -113,10 +114,17 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub AboutBoxAndUpdateCheck()
-        If Environment.GetEnvironmentVariable("C_SAME_VERSION") = "1" Then
-            ' The second run of this test (below), against a server that has the program's version.
-            Start(Settings()).ToolStripMenuItem6.PerformClick()
+        Dim same = Environment.GetEnvironmentVariable("C_SAME_VERSION")
+        If same <> "" Then
+            ' The second run of this test (below), against a server that has the program's version,
+            ' then one that gives no answer.
+            Dim f0 As Form1 = Start(Settings())
+            f0.ToolStripMenuItem6.PerformClick()
             Assert.Equal({"You have the latest version."}, Messages)
+            File.Delete(Path.Combine(same, "version.txt"))
+            Messages.Clear()
+            f0.ToolStripMenuItem6.PerformClick()
+            Assert.StartsWith("Error: ", Messages.Single)
             Return
         End If
         Dim f As Form1 = Start(Settings())
@@ -147,7 +155,7 @@ Public Class ServiceTests
             Dim run As New ProcessStartInfo("mono", "xunit.console.exe MelleDor.Tests.dll -noappdomain -method MelleDor.ServiceTests.AboutBoxAndUpdateCheck") With {
                 .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory}
             run.EnvironmentVariables("STUB_SERVER") = "https://127.0.0.1:" & port
-            run.EnvironmentVariables("C_SAME_VERSION") = "1"
+            run.EnvironmentVariables("C_SAME_VERSION") = dat
             Dim p = Process.Start(run)
             Dim out = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
@@ -177,6 +185,9 @@ Public Class ServiceTests
         f.Label7.Text = "Dest:EHAM 18R"
         Assert.Equal("51.4776/-0.4332/270", f.get_ap_latlon(0))
         Assert.Equal("52.3622/4.7119/181", f.get_ap_latlon(1))
+        ' A runway missing from the file falls back to the one below it (22 for 23).
+        f.Label7.Text = "Dest:EHAM 23"
+        Assert.Equal("52.3138/4.7971/221", f.get_ap_latlon(1))
         f.Label6.Text = "Dep:EGLL 05"
         Assert.True(String.IsNullOrEmpty(f.get_ap_latlon(0)))
         Assert.Equal(Color.Red, f.CheckBox11.ForeColor)
