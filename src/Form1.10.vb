@@ -274,6 +274,8 @@ Partial Public Class Form1
                 Dim im2 As New Bitmap(CInt(im.Width * 1.5), CInt(im.Height * 1.5))
                 Dim nGraphics As Graphics = Graphics.FromImage(im2)
                 nGraphics.DrawImage(im, 0, 0)
+                nGraphics.Dispose()
+                im.Dispose()
                 Dim marker_image As New GMarkerGoogle(gmapMarker, im2)
 
                 ' The bitmap is 1.5 times the icon and the icon is drawn at its top-left, so a
@@ -688,7 +690,7 @@ L0:
                 RouteList.Items.Item(i).ForeColor = Color.Black
             Next
             For i = 0 To RouteList.Items.Count - 1
-                If RouteList.Items.Item(i).SubItems.Count > 3 Then
+                If RouteList.Items.Item(i).SubItems.Count > 4 Then
                     If InStr(RouteList.Items.Item(i).SubItems(4).Text, s1) > 0 Then
                         RouteList.Items.Item(i).BackColor = Color.FromArgb(0, 120, 215)
                         RouteList.Items.Item(i).ForeColor = Color.White

@@ -66,11 +66,12 @@ Partial Public Class Form1
                 If x = 0 Then x = InStr(s1, "desce")
                 If x > 0 Then
 
-                    ' Backs up to the "[" before the arrival keyword and 10 characters further, so
-                    ' the position record just before it is included.
+                    ' Backs up to the "[" before the arrival keyword and 10 characters further (at
+                    ' most to the start of the log), so the position record just before it is
+                    ' included.
                     alt1 = InStrRev(s1, "[", x)
                     If alt1 > 0 Then
-                        s1 = Mid(s1, alt1 - 10)
+                        s1 = Mid(s1, Math.Max(alt1 - 10, 1))
                     Else
                         s1 = Mid(s1, x)
                     End If

@@ -118,7 +118,7 @@ noo:
         f = Application.StartupPath & "\system\tmp.log"
         Dim s As String = loadtext(f)
 
-        If s = "" Then Exit Sub
+        If s = "" Then SetCursorDefault() : Exit Sub
 
         ProgressBar1.Value = 10
 
@@ -194,12 +194,13 @@ noo:
                 add_lv4()
                 TabControl1.SelectedIndex = 2   'Insert, bat-4.7.0+
                 tabs = 4
+                SetCursorDefault()
                 Exit Sub
             End If
 
             g = MsgBox("No Coordinates found." & vbCrLf & vbCrLf & "Check possible Crash Report" & vbCrLf & vbCrLf & "Open file as text?",
                        vbYesNo)
-            If g = vbNo Then Exit Sub
+            If g = vbNo Then SetCursorDefault() : Exit Sub
             _logData = s
             f = Application.StartupPath & "\system\1.txt"
             savetext(f, s)

@@ -699,6 +699,7 @@ Partial Public Class Form1
             ' P1 counts pilot rows from processed lines (ii4), and P2 counts the rest (zz1). For
             ' example, 3 and 1 give 75% and 25%.
             a_ = ii4 + zz1
+            b2 = 0
             If a_ > 0 Then
                 tx = ii4 / a_
                 b2 = Math.Floor(tx * 100)

@@ -125,8 +125,8 @@ Partial Public Class Form1
         Else
             tokens = Split(s1, "#")
             ' tmp is the highest layer in hundreds of feet. The top is that plus 1000 ft, or 6000
-            ' ft if the highest layer is below 10000 ft. For example, ovc250 gives 26000.
-            If tmp < 100 Then
+            ' ft if the highest layer is below 5000 ft. For example, ovc250 gives 26000.
+            If tmp < 50 Then
                 tmp = 60
             Else
                 tmp += 10

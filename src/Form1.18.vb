@@ -105,13 +105,13 @@ Partial Public Class Form1
                 ' record below 1000.
                 If enroute = -1 Then  'only enroute select
                     Label24.Text = "en route"
-                    If CDbl(b(4)) > 1000 Then
+                    If IsNumeric(b(4)) AndAlso CDbl(b(4)) > 1000 Then
                         ff = True   '--- na enroute select 
                     Else
                         ff = False   '--- na enroute select 
                     End If
                 Else
-                    If enroute = 0 And CDbl(b(4)) < 1000 Then  ' show all  <1000
+                    If enroute = 0 AndAlso IsNumeric(b(4)) AndAlso CDbl(b(4)) < 1000 Then  ' show all  <1000
                         ff = True   '--- na enroute select 
                     End If
                 End If

@@ -177,7 +177,7 @@ Partial Public Class Form1
 
         Next
 
-        If pth = "" Then
+        If pth_lts = "" Then
             If pth_lts = "" Then pth_lts = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\AppData\Roaming\fsltl-trafic-injector\logs\fsltl-traffic.log"
 
         End If

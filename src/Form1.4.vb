@@ -311,6 +311,7 @@ Partial Public Class Form1
         pt = InStr(sarr(1), "</route>")
         If pt = 0 Then
             MsgBox("No route found!")
+            SetCursorDefault()
             Exit Function
         End If
         sarr(1) = sarr(1).Substring(0, pt - 1)

@@ -433,9 +433,10 @@ eh:
                         p2 = New Point(x1b, y1b)
                         gr1.DrawLine(linepen, p1, p2)
                     End If
-                    ' Altitude and the ln(3) text are written only when the point is more than 20
-                    ' px across from the previous one, so close points do not overprint.
-                    If Abs(x1 - lon1) > 20 Then
+                    ' Altitude and the ln(3) text are written for the first point, and then only
+                    ' when the point is more than 20 px across from the previous one, so close
+                    ' points do not overprint.
+                    If wp = 0 Or Abs(x1 - lon1) > 20 Then
                         DrawStr(gr, x1 - 16, y1 - 16, ln(2), 1)
                         DrawStr(gr, x1 - 16, y1 + 2, ln(3), 1)
                         DrawStr(gr1, x1b - 16, y1b - 16, ln(2), 1)
@@ -451,6 +452,8 @@ eh:
                 End If
             Next
         End If
+        gr.Dispose()
+        gr1.Dispose()
         PictureBox2.Invalidate()
         PictureBox1.Invalidate()
         SetCursorDefault()

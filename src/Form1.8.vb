@@ -656,7 +656,7 @@ eek:
         ' no dot yields the whole name.
         Dim ett As String = Mid(ListBox2.Items(idx), InStr(ListBox2.Items(idx), ".") + 1)
         Try
-            If Dir(path, vbDirectory) = "" Then CreateFolder(path)
+            If Dir(Application.StartupPath & "\simbrief", vbDirectory) = "" Then CreateFolder(Application.StartupPath & "\simbrief")
             With SaveFileDialog1
                 .Title = "Save File"
                 .Filter = ett & " Files | *." & ett

@@ -160,7 +160,7 @@ L0:
         Else
             Dim a As String
             a = ss
-            ftrim = Replace(a, namefile, "")
+            ftrim = Left(a, Len(a) - Len(namefile))
         End If
     End Function
 
