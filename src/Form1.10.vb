@@ -195,6 +195,7 @@ Partial Public Class Form1
         'Open selected file in editor
         Dim s1 As String
 
+        If ListBox1.SelectedItem Is Nothing Then Exit Sub
         s1 = gsxpth + "\" + ListBox1.SelectedItem.ToString
 
         Dim i As Long

@@ -23,8 +23,7 @@ Partial Public Class Form1
         Dim logrec, txt, curtime As String
         curtime = ""
         Dim ir As Integer = UBound(coms)
-        ' Starts at 1, so the first log line is never examined.
-        For i = 1 To ir
+        For i = 0 To ir
 
             ' A "[lat" line sets the time, which is prefixed only to the next message and then
             ' cleared.

@@ -312,14 +312,14 @@ aa:
             tot = 1
         End If
         'select cloud
+        ' This throws if the image file is missing, and clouds has no error handler.
+        Dim bb As New Bitmap(s)
         Dim p2 As New Pen(Brushes.Black, 1)
         p2.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
 
 
         Dim g = Graphics.FromImage(SecondaryChartBitmap) ' ag bruges til at outputte aag ang i picturebox
         g.TextRenderingHint = Drawing.Text.TextRenderingHint.AntiAlias
-        ' This throws if the image file is missing, and clouds has no error handler.
-        Dim bb As New Bitmap(s)
         Dim myFont As New Font("Arial", 10, FontStyle.Regular)
         Dim aBrush As Brush = New SolidBrush(Color.DarkBlue)
         PictureBox1.Image = Nothing
@@ -371,6 +371,9 @@ aa:
         bb.Dispose()
         PictureBox1.Refresh()
         g.Dispose()
+        p2.Dispose()
+        myFont.Dispose()
+        aBrush.Dispose()
     End Sub
 #End Region
 

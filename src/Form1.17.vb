@@ -364,6 +364,7 @@ cont1:
         busy = False
         copy_map()
         SetCursorDefault()
+        g.Dispose()
         Exit Sub
 err11:
         disable_timer()
@@ -424,6 +425,7 @@ err11:
         On Error GoTo err11
         Dim f1 As System.Drawing.Font = New Font("Arial", 8, FontStyle.Regular)
         Dim b1 As SolidBrush = New SolidBrush(System.Drawing.Color.Purple)
+        Dim f0 As System.Drawing.Font = f1, b0 As SolidBrush = b1
         Select Case q
             Case 1 ' waypoints
                 b1 = New SolidBrush(System.Drawing.Color.Purple)
@@ -449,6 +451,9 @@ err11:
         g.DrawString(sn, f1, b1, x, y)
         f1.Dispose()
         b1.Dispose()
+        ' A category that chose its own font or brush leaves the first ones to dispose too.
+        If Not f0 Is f1 Then f0.Dispose()
+        If Not b0 Is b1 Then b0.Dispose()
         Exit Sub
 err11:
         Resume Next

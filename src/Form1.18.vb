@@ -299,8 +299,12 @@ ex1:
                     Dim xPos As Single = (im.Width - sizeOfText.Width) / 2
                     Dim yPos As Single = (im.Height - sizeOfText.Height) / 2
                     G.DrawString(X, font, Brushes.Blue, xPos, yPos)
+                    font.Dispose()
                 End If
             End If
+            im.Dispose()
+            G.Dispose()
+            rotatingMatrix.Dispose()
             Dim btm As Bitmap = bitmapResult
             Dim Marker As GMarkerGoogle = New GMarkerGoogle(ap1, btm)
             ' On the 1.5x canvas, a third of its width equals half the icon, e.g. 48/3 = 16, so

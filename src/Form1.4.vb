@@ -261,6 +261,12 @@ Partial Public Class Form1
         Application.DoEvents()
 
         reso = objhttp.responseText
+        ' Status stays 0 when the request got no answer, e.g. with the network down.
+        If objhttp.Status = 0 Then
+            MsgBox("Error: no answer from SimBrief")
+            SetCursorDefault()
+            Exit Function
+        End If
         If Trim(reso) = "" Then
             MsgBox("Username not known")
             SetCursorDefault()

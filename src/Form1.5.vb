@@ -193,7 +193,7 @@ Partial Public Class Form1
                     ContactList.Items(ui).SubItems(0).ForeColor = Color.FromArgb(rbg, gbg, bbg)
                     ContactList.Items(ui).SubItems(1).ForeColor = Color.FromArgb(rbg, gbg, bbg)
                     ContactList.Items(ui).SubItems(2).ForeColor = Color.FromArgb(rbg, gbg, bbg)
-                    ContactList.Items(ui).SubItems(4).ForeColor = Color.FromArgb(rbg, gbg, bbg)
+                    ContactList.Items(ui).SubItems(3).ForeColor = Color.FromArgb(rbg, gbg, bbg)
                     ContactList.Items(ui).SubItems(4).ForeColor = Color.FromArgb(rbg, gbg, bbg)
                     ui = ui + 1
                 End If

@@ -304,6 +304,9 @@ eh:
         Dim x1 As Single
         Dim y1 As Single
         Dim linepen As Pen = New Pen(Brushes.DarkRed, 4)
+        ' A replaced pen is disposed only after the next one is made, so the new pen never reuses
+        ' its handle.
+        Dim oldpen As Pen
         Dim flinc As Integer
         Dim flval As Long
         Dim flevc As Integer
@@ -381,11 +384,15 @@ eh:
                         DrawStr(gr1, x1b - 16, 2, flnum, 2)
                         Dim p1 As New Point(CInt(x1), 20)
                         Dim p2 As New Point(CInt(x1), PictureBox2.Height - 20)
+                        oldpen = linepen
                         linepen = New Pen(Color.FromArgb(200, 200, 200), 2)
+                        oldpen.Dispose()
                         gr.DrawLine(linepen, p1, p2)
                         p1 = New Point(CInt(x1b), 20)
                         p2 = New Point(CInt(x1b), PictureBox2.Height - 20)
+                        oldpen = linepen
                         linepen = New Pen(Color.FromArgb(200, 200, 200), 2)
+                        oldpen.Dispose()
                         gr1.DrawLine(linepen, p1, p2)
                     End If
                     lwp = ln(0)
@@ -405,6 +412,7 @@ eh:
                         Dim p1 As New Point(lon1, lat1)
                         Dim p2 As New Point(x1, y1)
                         flevc = CInt(ln(2))
+                        oldpen = linepen
                         If flevc > 37900 Then
                             linepen = New Pen(Brushes.DarkBlue, linewidth2)
                         ElseIf flevc > 30000 Then
@@ -428,6 +436,7 @@ eh:
                         Else
                             linepen = New Pen(Brushes.Black, linewidth2)
                         End If
+                        oldpen.Dispose()
                         gr.DrawLine(linepen, p1, p2)
                         p1 = New Point(lon1b, lat1b)
                         p2 = New Point(x1b, y1b)
@@ -454,6 +463,7 @@ eh:
         End If
         gr.Dispose()
         gr1.Dispose()
+        linepen.Dispose()
         PictureBox2.Invalidate()
         PictureBox1.Invalidate()
         SetCursorDefault()
@@ -477,7 +487,7 @@ eh:
         SetCursorWait()
         gr3.Clear(Color.FromArgb(237, 233, 233))
         gr3.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
-        If WaypointFlightList = "" Then Exit Sub
+        If WaypointFlightList = "" Then gr3.Dispose() : Exit Sub
         wps = Split(WaypointFlightList, "#")
         If UBound(wps) > 1 Then
             ' Element 0 precedes the first "#", so bars run from 1 to UBound: width 460 with 8
@@ -508,6 +518,7 @@ eh:
             gr3.DrawRectangle(Pens.Black, x1, PictureBox3.Height - ht - 30, barwidth, ht)
             DrawStr(gr3, x1 + (barwidth * 0.3), PictureBox3.Height - 30, ln(1), 2)
         Next
+        gr3.Dispose()
         PictureBox3.Invalidate()
         Exit Sub
 eh:

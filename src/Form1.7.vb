@@ -348,7 +348,7 @@ L2:
                     If i = 0 Then Exit Function
                     sf = ss.Substring(0, i - 1)
                     sf2 = "#" & sf & ","
-                    ss = Mid(ss, i + 11)
+                    ss = Mid(ss, i + 9)
                     i = InStr(ss, "heading to")
                     If i = 0 Then Exit Function
                     sf = ss.Substring(0, i - 1)

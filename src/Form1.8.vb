@@ -426,7 +426,7 @@ eek:
         End If
         get_live(cury & "/" & curx) 'current
         ' When get_live leaves enroute at -1, the airport fetch is skipped.
-        If enroute = -1 Then Exit Sub
+        If enroute = -1 Then SetCursorDefault() : Exit Sub
         ' apdat holds "#"-separated records whose first two comma fields are a position. The
         ' record around the first match of icao is cut out and those fields become the get_live
         ' path, e.g. "#10,20,ABCD#" gives "10/20". A match in a leading record with no "#" before
@@ -616,11 +616,14 @@ eek:
                     client.DownloadFile(fle, pth)
                 End If
             End If
+            If Not _bitmapSeven Is Nothing Then _bitmapSeven.Dispose()
             _bitmapSeven = New Bitmap(PictureBox7.Width, PictureBox7.Height)
             PictureBox7.SizeMode = PictureBoxSizeMode.Zoom
             ' Image.FromFile keeps the file open while the image is in use, so the cached copy
-            ' cannot be replaced while it is shown.
+            ' cannot be replaced while it is shown; the image it replaces is disposed.
+            Dim oldImage As Image = PictureBox7.Image
             PictureBox7.Image = Image.FromFile(pth)
+            If Not oldImage Is Nothing Then oldImage.Dispose()
 
             Dim dc As Graphics = Graphics.FromImage(_bitmapSeven)
             dc.DrawImage(_bitmapSeven, 0, 0)

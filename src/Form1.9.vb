@@ -97,16 +97,15 @@ Partial Public Class Form1
             If s2 <> "" Then
                 s2 = Replace(s2, "Dep:", "")
                 s2 = Replace(s2, " ", "")
-                ' "Dep: ABCD 12" becomes "ABCD12" and then "ABCD". Fewer than four characters
-                ' throws, the empty Catch ends the save silently, and no dialog is shown.
-                s2 = s2.Substring(0, 4)
+                ' "Dep: ABCD 12" becomes "ABCD12" and then "ABCD"; a shorter text is kept whole.
+                s2 = Mid(s2, 1, 4)
                 s1 &= "(" & s2
             End If
             s2 = Label7.Text 'dest
             If s2 <> "" Then
                 s2 = Replace(s2, "Dest:", "")
                 s2 = Replace(s2, " ", "")
-                s2 = s2.Substring(0, 4)
+                s2 = Mid(s2, 1, 4)
                 s1 &= "-" & s2 & ")"
             End If
             s1 &= ".log"
@@ -133,7 +132,7 @@ Partial Public Class Form1
             End If
 
         Catch ex As Exception
-
+            MsgBox("Error: " & ex.Message)
 
         End Try
 
