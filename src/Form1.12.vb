@@ -689,7 +689,7 @@ err:
 
             x = InStr(s, ".")
             If x > 0 Then s = s.Substring(0, x - 1)
-            s = Char.ToUpper(CChar(s)) & s.Substring(1)
+            If s <> "" Then s = Char.ToUpper(CChar(s)) & s.Substring(1)
 
             Label29.Text = "Atis: " & get_atis & " " & s
 

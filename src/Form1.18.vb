@@ -353,9 +353,13 @@ ex1:
         Try
             Dim nx As String
             nx = Application.StartupPath & "/system/imgs/clr.jpg"
+            Dim oldBitmap As Bitmap = _backgroundBitmap
+            Dim oldImage As Image = PictureBox5.Image
             _backgroundBitmap = New Bitmap(PictureBox5.Width, PictureBox5.Height)
             PictureBox5.SizeMode = PictureBoxSizeMode.Zoom
             PictureBox5.Image = Image.FromFile(nx)
+            If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
+            If oldImage IsNot Nothing Then oldImage.Dispose()
         Catch ex As Exception
         End Try
     End Sub

@@ -540,9 +540,15 @@ Partial Public Class Form1
 
             ' New Bitmap throws when a control has zero width or height, for example while the
             ' form is minimized. The Catch then also skips the lines after it in this block.
+            Dim oldBitmap As Bitmap = SecondaryChartBitmap
             SecondaryChartBitmap = New Bitmap(GMapControl1.Width, GMapControl1.Height)
+            If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
+            oldBitmap = RouteChartBitmap
             RouteChartBitmap = New Bitmap(PictureBox2.Width, PictureBox2.Height)
+            If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
+            oldBitmap = BarChartBitmap
             BarChartBitmap = New Bitmap(PictureBox3.Width, PictureBox3.Height)
+            If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
             PictureBox2.BackColor = Color.Empty
             PictureBox2.Invalidate()
             PictureBox3.BackColor = Color.Empty

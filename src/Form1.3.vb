@@ -28,7 +28,9 @@ Partial Public Class Form1
         With PictureBox9
             .Width = GMapControl1.Width
             .Height = GMapControl1.Height
-            MapSnapshot = New Bitmap(.Width, .Height, Me.CreateGraphics)
+            Dim formGraphic As Graphics = Me.CreateGraphics
+            MapSnapshot = New Bitmap(.Width, .Height, formGraphic)
+            formGraphic.Dispose()
         End With
         ComboBox2.Items.Add("---")
         ComboBox2.Items.Add("Destination")
@@ -342,7 +344,7 @@ L0:
                 cap(curf)
             End If
         Catch ex As Exception
-
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 
@@ -700,7 +702,7 @@ L0:
     ''' <summary>
     ''' Returns the column 6 text of the first AtisList entry that contains every space-separated
     ''' word of s2, matched as substrings and without regard to case. It also sets reply to the
-    ''' entry that follows it.
+    ''' entry that follows it, or to "" when it is the last entry.
     ''' </summary>
     Function get_line(s2 As String) As String
         Dim aa As Integer, ss As String
@@ -724,7 +726,7 @@ L0:
 
                     If bx = UBound(m) Then
                         get_line = .Items(aa).SubItems(6).Text
-                        reply = .Items(aa + 1).SubItems(6).Text
+                        If aa + 1 < .Items.Count Then reply = .Items(aa + 1).SubItems(6).Text Else reply = ""
 
                         Exit For
                     End If

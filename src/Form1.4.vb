@@ -17,9 +17,10 @@ Partial Public Class Form1
             ' curf.
             Dim txt As String = loadtext(curf)
             Dim p As String = Application.StartupPath + "\system\1.txt"
-            savetext(p, txt)
+            File.WriteAllText(p, txt)
             Process.Start(p)
         Catch ex As Exception
+            MsgBox("Error: " & ex.Message)
         End Try
 
     End Sub
@@ -55,6 +56,7 @@ Partial Public Class Form1
             Loop
         Catch ex As Exception
         End Try
+        printFont.Dispose()
     End Sub
 
     ''' <summary>

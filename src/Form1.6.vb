@@ -138,9 +138,8 @@ eh:
                 Case 0 : ss = pthbatc
                 Case 1
                     ss = pthbatc
-                    ' Replace changes every "Player" in the path, directory names included, not
-                    ' only the file name.
-                    ss = Replace(ss, "Player", "Player-prev")
+                    ' Only the file name is changed; "Player" in a folder name is kept.
+                    ss = Mid(ss, 1, Len(ss) - Len(Path.GetFileName(ss))) & Replace(Path.GetFileName(ss), "Player", "Player-prev")
             End Select
             If Dir(ss) = "" Then
                 SetCursorDefault()
@@ -156,6 +155,8 @@ eh:
                 plot_map(False)
             End If
         Catch ex As Exception
+            SetCursorDefault()
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 
@@ -652,7 +653,7 @@ eh:
 
             End If
         Catch ex As Exception
-
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 End Class

@@ -34,6 +34,7 @@ Partial Public Class Form1
                 If i = 0 Then i = InStr(s1, "crash")
                 If i = 0 Then
                     MsgBox("Contains no error report")
+                    Exit Sub
                 End If
                 f = Application.StartupPath & "\system\currentlog_error.txt"
                 st = Mid(st, i)
@@ -70,6 +71,7 @@ Partial Public Class Form1
                 End If
             End If
         Catch ex As Exception
+            MsgBox("Error: " & ex.Message)
         End Try
 
     End Sub
@@ -202,6 +204,7 @@ Partial Public Class Form1
         If Trim(reg) = "" Then
             MsgBox("Registration unavailable.")
             ShowNoPhoto()
+            client.Dispose()
             Exit Sub
         End If
 
@@ -228,6 +231,7 @@ Partial Public Class Form1
             If UBound(sa) < 1 Then
                 SetCursorDefault()
                 ShowNoPhoto()
+                client.Dispose()
                 Exit Sub
             End If
 
@@ -261,13 +265,16 @@ Partial Public Class Form1
                                     m = bc.Width / PictureBox5.Width
                                     If m = 0 Then m = 1
                                     mm = bc.Height / m
-                                    _backgroundBitmap = New Bitmap(PictureBox5.Width, mm, Me.CreateGraphics())
+                                    Dim formGraphic As Graphics = Me.CreateGraphics()
+                                    _backgroundBitmap = New Bitmap(PictureBox5.Width, mm, formGraphic)
+                                    formGraphic.Dispose()
                                     Dim oGraphic3 As Graphics = Graphics.FromImage(_backgroundBitmap)
                                     ' The bitmap is exactly the box width, so sca is 1 and the
                                     ' photo fills the bitmap.
                                     Dim sca As Single = PictureBox5.Width / _backgroundBitmap.Width
-                                    oGraphic3.DrawImage(System.Drawing.Image.FromStream(ms), New Rectangle(0, 0, _backgroundBitmap.Width * sca,
+                                    oGraphic3.DrawImage(bc, New Rectangle(0, 0, _backgroundBitmap.Width * sca,
                                                 _backgroundBitmap.Height * sca))
+                                    oGraphic3.Dispose()
                                     PictureBox5.Height = _backgroundBitmap.Height * sca
                                     PictureBox5.Refresh()
                                 Case 1
@@ -301,11 +308,13 @@ Partial Public Class Form1
                                     PictureBox8.Top = PictureBox1.Top + PictureBox1.Height - PictureBox8.Height
                                     _bitmapEight = New Bitmap(PictureBox8.Width, PictureBox8.Height)
                                     Dim oGraphic8 As Graphics = Graphics.FromImage(_bitmapEight)
-                                    oGraphic8.DrawImage(System.Drawing.Image.FromStream(ms), New Rectangle(0, 0, _bitmapEight.Width,
+                                    oGraphic8.DrawImage(bc, New Rectangle(0, 0, _bitmapEight.Width,
                                                 _bitmapEight.Height))
+                                    oGraphic8.Dispose()
                                     PictureBox8.Refresh()
                                     PictureBox8.Visible = True
                             End Select
+                            bc.Dispose()
                             GoTo L1
                         End If
                     End If
@@ -319,6 +328,7 @@ L1:
         ' Drops the references to the late-bound COM objects.
         ms2 = Nothing
         request = Nothing
+        client.Dispose()
         SetCursorDefault()
         Exit Sub
 L2:
@@ -435,9 +445,10 @@ L2:
             If SaveFileDialog1.ShowDialog = DialogResult.OK Then
                 fn = SaveFileDialog1.FileName
                 If fn = "" Then Exit Sub
-                savetext(fn, logdat)
+                File.WriteAllText(fn, logdat)
             End If
         Catch ex As Exception
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
     Private Sub CheckBox7_MouseUp(sender As Object, e As MouseEventArgs)

@@ -576,13 +576,15 @@ eek:
                 End If
             End If
         Next
-        ' With no "_mda" link, sim_txt is empty, the download raises an error and the handler
-        ' moves on, so ss.txt is read as it already stands.
+        ' The text from an earlier briefing is deleted first. With no "_mda" link, sim_txt is
+        ' empty, the download raises an error and the handler moves on, so ss.txt is missing:
+        ' loadtext reports it and the sub stops before TextBox7 is filled.
         Dim client As WebClient = New WebClient()
+        Kill(Application.StartupPath & "\simbrief\ss.txt")
         client.DownloadFile(sim_txt, Application.StartupPath & "\simbrief\ss.txt")
         Application.DoEvents()
         tm = loadtext(Application.StartupPath & "\simbrief\ss.txt")
-        If tm = "" Then Exit Sub
+        If tm = "" Then SetCursorDefault() : Exit Sub
         ' A Windows TextBox breaks lines only on CRLF.
         tm = Replace(tm, vbLf, vbCrLf)
         TextBox7.Text = tm

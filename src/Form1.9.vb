@@ -272,8 +272,7 @@ Partial Public Class Form1
             plot_map(False)
 
         Catch ex As Exception
-
-
+            MsgBox("Error: " & ex.Message)
         End Try
     End Sub
 
