@@ -668,7 +668,7 @@ Partial Public Class Form1
                                         ContactList.Items(ii).SubItems(0).ForeColor = Color.FromArgb(b1_, b2_, b3_)
                                         ContactList.Items(ii).SubItems(1).ForeColor = Color.FromArgb(b1_, b2_, b3_)
                                         ContactList.Items(ii).SubItems(2).ForeColor = Color.FromArgb(b1_, b2_, b3_)
-                                        ContactList.Items(ii).SubItems(4).ForeColor = Color.FromArgb(b1_, b2_, b3_)
+                                        ContactList.Items(ii).SubItems(3).ForeColor = Color.FromArgb(b1_, b2_, b3_)
                                         ContactList.Items(ii).SubItems(4).ForeColor = Color.FromArgb(b1_, b2_, b3_)
 
                                         If tw = -1 Then
