@@ -197,9 +197,10 @@ x:
                             ts2 = Mid(s, t)
                             a1 = Split(ts2, " ")
                             t = InStr(s, a1(1))
-                            If t > 0 Then
+                            If t > 0 And a1(1) <> "" Then
                                 ' Breaks the line after the information letter so the rest of the
-                                ' report becomes its own paragraph.
+                                ' report becomes its own paragraph; with no letter after a single
+                                ' space the line stays whole.
                                 ts2 = s.Substring(0, t + Len(a1(1)))
                                 s = ts2 & vbCrLf & vbCrLf & Mid(s, t + Len(a1(1))) & vbCrLf
                             End If

@@ -56,11 +56,12 @@ Public Class ParserTests
     <Fact>
     Public Sub InputAndAiLinesAndAtisWithTwoSpaces()
         ' An "input:" line keeps its whole text, an AI-processed line opens no message box, and an
-        ' ATIS "information" followed by two spaces is shown (its empty letter is not searched for ever).
+        ' ATIS "information" followed by two spaces is shown whole (its empty letter is not searched).
         Dim f As Form1 = Scan("b-input.log")
         Assert.Equal(" Request departure, Speedbird 123", f.AtisList.Items(1).SubItems(6).Text)
         Assert.Empty(Messages)
-        Assert.Contains("information  Alpha. Runway 27R", f.RichTextOutput.Text)
+        Dim upd = "updated Heathrow information  Alpha. Runway 27R in use."
+        Assert.Equal({"Heathrow information  Alpha spoken", upd, upd}, f.RichTextOutput.Lines.Select(Function(l) l.Trim).Where(Function(l) l <> ""))
     End Sub
 
     <Fact>
