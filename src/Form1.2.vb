@@ -53,8 +53,8 @@ Partial Public Class Form1
 
                 curf = pthbatc
             End If
-            ' The function returns True once the file checks pass. The early exit above returns
-            ' False.
+            ' The function returns True once the file checks pass. The early exit above, and an
+            ' error in the parse below, return False.
             lets_go = True
             parse_log(curf, 0)
             calc_route(0)

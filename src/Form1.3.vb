@@ -37,8 +37,8 @@ Partial Public Class Form1
         ComboBox2.Items.Add("Departure")
 
         ' Without elevation, a second copy is started with the "runas" verb and the same
-        ' arguments, which asks for UAC approval, and this copy then exits. If that start fails, the handler above skips it and
-        ' the warning and exit still run.
+        ' arguments, which asks for UAC approval, and this copy then exits. If that start fails,
+        ' the handler above skips it and the warning and exit still run.
         If Not IsRunningAsAdmin() Then
             Dim startInfo As New ProcessStartInfo() With {
                 .FileName = Application.ExecutablePath,
