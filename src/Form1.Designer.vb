@@ -1710,4 +1710,55 @@ Partial Class Form1
     Friend WithEvents Copy As ToolStripMenuItem
     Friend WithEvents TabPage4 As TabPage
     Friend WithEvents Button3 As Button
+    Friend WithEvents FlightListView As ListView
+    Friend WithEvents ToolStripSeparator4 As ToolStripSeparator
+    Friend WithEvents TextBox6 As TextBox
+    Friend WithEvents TextBox3 As TextBox
+    Friend WithEvents TabPage6 As TabPage
+    Friend WithEvents TimeLineList As ListView
+    Friend WithEvents Button4 As Button
+    Friend WithEvents TabPage7 As TabPage
+    Friend WithEvents Label2 As Label
+    Friend WithEvents CheckBox3 As CheckBox
+    Friend WithEvents CheckBox2 As CheckBox
+    Friend WithEvents Button8 As Button
+    Friend WithEvents ComboBox1 As ComboBox
+    Friend WithEvents Timer1 As Timer
+    Friend WithEvents Label12 As Label
+    Friend WithEvents Label13 As Label
+    Friend WithEvents RadioButton2 As RadioButton
+    Friend WithEvents RadioButton1 As RadioButton
+    Friend WithEvents Label15 As Label
+    Friend WithEvents TabPage8 As TabPage
+    Friend WithEvents PictureBox2 As PictureBox
+    Friend WithEvents RadioButton4 As RadioButton
+    Friend WithEvents RadioButton3 As RadioButton
+    Friend WithEvents GroupBox1 As GroupBox
+    Friend WithEvents RadioButton5 As RadioButton
+    Friend WithEvents PictureBox3 As PictureBox
+    Friend WithEvents Label16 As Label
+    Friend WithEvents Label17 As Label
+    Friend WithEvents RouteList As ListView
+    Friend WithEvents CheckBox4 As CheckBox
+    Friend WithEvents ToolStripSeparator5 As ToolStripSeparator
+    Friend WithEvents ClearAllToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents CheckBox6 As CheckBox
+    Friend WithEvents PictureBox4 As PictureBox
+    Friend WithEvents CrashReportToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents OpenLogToolStripMenuItem1 As ToolStripMenuItem
+    Friend WithEvents CurrentLogToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents BeyondATClogToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents TabPage10 As TabPage
+    Friend WithEvents Label5 As Label
+    Friend WithEvents Label10 As Label
+    Friend WithEvents Label19 As Label
+    Friend WithEvents TALTAREXDiscordToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents Label20 As Label
+    Friend WithEvents TextBox12 As TextBox
+    Friend WithEvents TabPage9 As TabPage
+    Friend WithEvents Label4 As Label
+    Friend WithEvents FlightsList As ListView
+    Friend WithEvents Label21 As Label
+    Friend WithEvents Button2 As Button
+    Friend WithEvents Button10 As Button
 End Class
