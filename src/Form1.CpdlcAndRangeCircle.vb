@@ -296,7 +296,7 @@ err0:
 
     End Sub
 
-    Private Sub lv3_MouseDown(sender As Object, e As MouseEventArgs) Handles FlightListView.MouseDown
+    Private Sub FlightListView_MouseDown(sender As Object, e As MouseEventArgs) Handles FlightListView.MouseDown
         If e.Button = MouseButtons.Right Then
             _menuSource = 3
             menu1.Show(FlightListView, e.Location)
@@ -308,7 +308,7 @@ err0:
     End Sub
 
 
-    Private Sub lv11_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemListView.SelectedIndexChanged
+    Private Sub ItemListView_SelectedIndexChanged(sender As Object, e As EventArgs) Handles ItemListView.SelectedIndexChanged
 
     End Sub
 

@@ -454,7 +454,7 @@ L2:
     Private Sub CheckBox7_MouseUp(sender As Object, e As MouseEventArgs)
         get_traffic(0)
     End Sub
-    Private Sub lv8_DoubleClick(sender As Object, e As EventArgs) Handles AllFlightsList.DoubleClick
+    Private Sub AllFlightsList_DoubleClick(sender As Object, e As EventArgs) Handles AllFlightsList.DoubleClick
         Dim i0 As Integer = -1
         Dim t As String
         Try

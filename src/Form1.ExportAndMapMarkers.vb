@@ -203,7 +203,7 @@ Partial Public Class Form1
         i = Shell("NOTEPAD.EXE """ + s1 + """", AppWinStyle.NormalFocus)
 
     End Sub
-    Private Sub lv1_MouseClick(sender As Object, e As MouseEventArgs) Handles AtisList.MouseClick
+    Private Sub AtisList_MouseClick(sender As Object, e As MouseEventArgs) Handles AtisList.MouseClick
 
         'Selected item from ListView1 (ATC)
 
@@ -449,7 +449,7 @@ L0:
         copy_map()
         plot_map(False)
     End Sub
-    Private Sub HandleNoOpEvent(sender As Object, e As EventArgs) Handles Label14.Click
+    Private Sub Label14_Click(sender As Object, e As EventArgs) Handles Label14.Click
 
     End Sub
 
@@ -537,7 +537,7 @@ L0:
         gmap.Refresh()
 
     End Sub
-    Private Sub lv6_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RouteList.MouseClick
+    Private Sub RouteList_MouseClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles RouteList.MouseClick
 
         'plot selected route on route tab
 

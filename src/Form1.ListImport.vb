@@ -269,7 +269,7 @@ fin:
         Return ((xtil / n) * 360.0) - 180.0
     End Function
 
-    Private Sub ContextMenuStrip1_Opening(sender As Object, e As CancelEventArgs) Handles menu1.Opening
+    Private Sub menu1_Opening(sender As Object, e As CancelEventArgs) Handles menu1.Opening
 
     End Sub
 

@@ -89,7 +89,7 @@ er:
         Resume Next
     End Function
 
-    Private Sub label26_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub Label26_MouseDown(sender As Object, e As MouseEventArgs)
         Label26.Visible = False
     End Sub
 

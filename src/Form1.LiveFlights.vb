@@ -7,7 +7,7 @@ Imports System.Drawing.Drawing2D
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub lv8_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles AllFlightsList.ColumnClick
+    Private Sub AllFlightsList_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles AllFlightsList.ColumnClick
         Try
 
             ' Clicking the sorted column flips the order; a new column starts ascending.
@@ -27,7 +27,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub lv9_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles FlightsList.ColumnClick
+    Private Sub FlightsList_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles FlightsList.ColumnClick
         Try
 
             If e.Column = lvwColumnSorter9.SortColumn Then

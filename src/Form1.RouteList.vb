@@ -701,7 +701,7 @@ err:
 
     End Function
 
-    Public Sub picture1box1_mousewheel(sender As Object, e As MouseEventArgs)
+    Public Sub PictureBox1_MouseWheel(sender As Object, e As MouseEventArgs)
 
         Dim l As Boolean
 
@@ -806,7 +806,7 @@ err:
 
     End Function
 
-    Private Sub lv1_MouseDown(sender As Object, e As MouseEventArgs) Handles AtisList.MouseDown
+    Private Sub AtisList_MouseDown(sender As Object, e As MouseEventArgs) Handles AtisList.MouseDown
 
         If (e.Button = MouseButtons.Right) Then
 

@@ -39,10 +39,10 @@ Partial Public Class Form1
     Private Sub Form1_PreviewKeyDown(sender As Object, e As PreviewKeyDownEventArgs) Handles Me.PreviewKeyDown
     End Sub
 
-    Private Sub lv6_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RouteList.SelectedIndexChanged
+    Private Sub RouteList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles RouteList.SelectedIndexChanged
 
     End Sub
-    Private Sub lv8_SelectedIndexChanged(sender As Object, e As EventArgs) Handles AllFlightsList.SelectedIndexChanged
+    Private Sub AllFlightsList_SelectedIndexChanged(sender As Object, e As EventArgs) Handles AllFlightsList.SelectedIndexChanged
 
     End Sub
 
@@ -308,7 +308,7 @@ eek:
         SetCursorDefault()
     End Sub
 
-    Private Sub lv4_MouseDown(sender As Object, e As MouseEventArgs) Handles TimeLineList.MouseDown
+    Private Sub TimeLineList_MouseDown(sender As Object, e As MouseEventArgs) Handles TimeLineList.MouseDown
         If e.Button <> MouseButtons.Right Then Exit Sub
         ' _menuSource tells the shared menu1 which list opened it: 4 for TimeLineList, 2 for
         ' ContactList.
@@ -316,7 +316,7 @@ eek:
         menu1.Show(TimeLineList, e.Location)
     End Sub
 
-    Private Sub lv6_MouseDown(sender As Object, e As MouseEventArgs)
+    Private Sub RouteList_MouseDown(sender As Object, e As MouseEventArgs)
 
     End Sub
 
@@ -462,7 +462,7 @@ eek:
         plot_map(True)
     End Sub
 
-    Private Sub lv2_MouseDown(sender As Object, e As MouseEventArgs) Handles ContactList.MouseDown
+    Private Sub ContactList_MouseDown(sender As Object, e As MouseEventArgs) Handles ContactList.MouseDown
         If e.Button <> MouseButtons.Right Then Exit Sub
         _menuSource = 2
         menu1.Show(ContactList, e.Location)
@@ -485,7 +485,7 @@ eek:
     Private Sub CheckBox9_MouseUp(sender As Object, e As MouseEventArgs) Handles CheckBox9.MouseUp
     End Sub
 
-    Private Sub lv9_MouseUp(sender As Object, e As MouseEventArgs) Handles FlightsList.MouseUp
+    Private Sub FlightsList_MouseUp(sender As Object, e As MouseEventArgs) Handles FlightsList.MouseUp
         Dim icao As String
         Dim rw As Integer
         Try

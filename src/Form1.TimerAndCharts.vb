@@ -581,7 +581,7 @@ eh:
 
     End Sub
 
-    Private Sub lv6_Click(sender As Object, e As EventArgs) Handles RouteList.Click
+    Private Sub RouteList_Click(sender As Object, e As EventArgs) Handles RouteList.Click
         ' -1 means no item is selected.
         SelectedListIndex = -1
         Try

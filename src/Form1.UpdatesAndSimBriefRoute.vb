@@ -84,7 +84,7 @@ Partial Public Class Form1
         Return res
     End Function
 
-    Private Sub lv1_DrawColumnHeader(sender As Object, e As DrawListViewColumnHeaderEventArgs) Handles AtisList.DrawColumnHeader
+    Private Sub AtisList_DrawColumnHeader(sender As Object, e As DrawListViewColumnHeaderEventArgs) Handles AtisList.DrawColumnHeader
 
     End Sub
 
@@ -186,7 +186,7 @@ Partial Public Class Form1
     End Function
 
 
-    Private Sub lv2_MouseUp(sender As Object, e As MouseEventArgs) Handles ContactList.MouseUp
+    Private Sub ContactList_MouseUp(sender As Object, e As MouseEventArgs) Handles ContactList.MouseUp
         Dim j As Integer
         If _searchActive Then
             ContactList.SelectedItems.Clear()
