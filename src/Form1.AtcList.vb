@@ -5,7 +5,7 @@ Partial Public Class Form1
     ''' Rebuilds AtisList and ContactList from the log text s2. It also sets the callsign label, the
     ''' level changes in TextBox12, WaypointFlightList, the approach type and the P1/P2 share.
     ''' </summary>
-    Sub add_lv1(ByVal s2 As String, ByVal nfrq As Boolean, aa As Integer)
+    Sub add_atc_rows(ByVal s2 As String, ByVal nfrq As Boolean, aa As Integer)
         Dim a_, hh, f2, tw, wi2, ii, ii4, zz1, cl2, b1 As Integer
         Dim b2 As Long, c2 As Long, d2 As Long
         Dim z(), bb1(), parts() As String
@@ -49,14 +49,14 @@ Partial Public Class Form1
             ' piece than there are matches: "a[ATISb[ATISc" gives UBound 2. When all three counts
             ' are unchanged, nothing is rebuilt, and the wait cursor set above is restored before
             ' leaving.
-            If b2 = lv1_len And c2 = lv1_len2 And d2 = lv1_len3 Then
+            If b2 = instr_count And c2 = speech_count And d2 = atis_count Then
                 SetCursorDefault()
                 Exit Sub
             End If
         End If
-        lv1_len = b2
-        lv1_len2 = c2
-        lv1_len3 = d2
+        instr_count = b2
+        speech_count = c2
+        atis_count = d2
         ' Removing CR leaves lines split on LF without a trailing CR, so tests such as
         ' EndsWith(".") below see the real last character.
         s2 = Replace(s2, Chr(13), "")
@@ -64,7 +64,7 @@ Partial Public Class Form1
 
         get_lvcolumns(1)
         If callsign = "" Then
-            get_callsignfeb(s2)
+            guess_callsign(s2)
         End If
         Label10.Text = callsign
         If callsign = "" Then

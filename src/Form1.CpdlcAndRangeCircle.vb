@@ -313,7 +313,7 @@ err0:
     End Sub
 
     Private Sub PictureBox5_Paint_1(sender As Object, e As PaintEventArgs) Handles PictureBox5.Paint
-        e.Graphics.DrawImage(_backgroundBitmap, 0, 0)
+        e.Graphics.DrawImage(TrafficPhotoBitmap, 0, 0)
     End Sub
 
     Private Sub Button3_Click(sender As Object, e As EventArgs) Handles Button3.Click

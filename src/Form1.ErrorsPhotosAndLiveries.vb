@@ -83,9 +83,9 @@ Partial Public Class Form1
         get_errors(curf, 0)
     End Sub
     Private Sub Form1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
-        ' Backspace (character code 8) sets dtmp.
+        ' Backspace (character code 8) sets backspaced.
         If Asc(e.KeyChar.ToString) = 8 Then
-            dtmp = True
+            backspaced = True
         End If
     End Sub
     Private Sub CheckBox6_MouseUp(sender As Object, e As MouseEventArgs) Handles CheckBox6.MouseUp
@@ -266,27 +266,27 @@ Partial Public Class Form1
                                     If m = 0 Then m = 1
                                     mm = bc.Height / m
                                     Dim formGraphic As Graphics = Me.CreateGraphics()
-                                    _backgroundBitmap = New Bitmap(PictureBox5.Width, mm, formGraphic)
+                                    TrafficPhotoBitmap = New Bitmap(PictureBox5.Width, mm, formGraphic)
                                     formGraphic.Dispose()
-                                    Dim oGraphic3 As Graphics = Graphics.FromImage(_backgroundBitmap)
+                                    Dim oGraphic3 As Graphics = Graphics.FromImage(TrafficPhotoBitmap)
                                     ' The bitmap is exactly the box width, so sca is 1 and the
                                     ' photo fills the bitmap.
-                                    Dim sca As Single = PictureBox5.Width / _backgroundBitmap.Width
-                                    oGraphic3.DrawImage(bc, New Rectangle(0, 0, _backgroundBitmap.Width * sca,
-                                                _backgroundBitmap.Height * sca))
+                                    Dim sca As Single = PictureBox5.Width / TrafficPhotoBitmap.Width
+                                    oGraphic3.DrawImage(bc, New Rectangle(0, 0, TrafficPhotoBitmap.Width * sca,
+                                                TrafficPhotoBitmap.Height * sca))
                                     oGraphic3.Dispose()
-                                    PictureBox5.Height = _backgroundBitmap.Height * sca
+                                    PictureBox5.Height = TrafficPhotoBitmap.Height * sca
                                     PictureBox5.Refresh()
                                 Case 1
                                     m = bc.Width / PictureBox6.Width
                                     If m = 0 Then m = 1
                                     mm = bc.Height / m
-                                    _bitmapSix = New Bitmap(PictureBox6.Width, mm, Me.CreateGraphics())
-                                    Dim oGraphic2 As Graphics = Graphics.FromImage(_bitmapSix)
-                                    Dim sca As Single = PictureBox6.Width / _bitmapSix.Width
-                                    oGraphic2.DrawImage(System.Drawing.Image.FromStream(ms), New Rectangle(0, 0, _bitmapSix.Width * sca,
-                                                _bitmapSix.Height * sca))
-                                    PictureBox6.Height = _bitmapSix.Height * sca
+                                    PhotoThumbnailBitmap = New Bitmap(PictureBox6.Width, mm, Me.CreateGraphics())
+                                    Dim oGraphic2 As Graphics = Graphics.FromImage(PhotoThumbnailBitmap)
+                                    Dim sca As Single = PictureBox6.Width / PhotoThumbnailBitmap.Width
+                                    oGraphic2.DrawImage(System.Drawing.Image.FromStream(ms), New Rectangle(0, 0, PhotoThumbnailBitmap.Width * sca,
+                                                PhotoThumbnailBitmap.Height * sca))
+                                    PictureBox6.Height = PhotoThumbnailBitmap.Height * sca
                                     PictureBox6.Refresh()
                                 Case 2
                                     If PictureBox1.Height > PictureBox6.Height Then
@@ -306,10 +306,10 @@ Partial Public Class Form1
                                     PictureBox8.Visible = False
                                     PictureBox8.Left = PictureBox1.Left + (PictureBox1.Width - PictureBox8.Width) / 2
                                     PictureBox8.Top = PictureBox1.Top + PictureBox1.Height - PictureBox8.Height
-                                    _bitmapEight = New Bitmap(PictureBox8.Width, PictureBox8.Height)
-                                    Dim oGraphic8 As Graphics = Graphics.FromImage(_bitmapEight)
-                                    oGraphic8.DrawImage(bc, New Rectangle(0, 0, _bitmapEight.Width,
-                                                _bitmapEight.Height))
+                                    LargePhotoBitmap = New Bitmap(PictureBox8.Width, PictureBox8.Height)
+                                    Dim oGraphic8 As Graphics = Graphics.FromImage(LargePhotoBitmap)
+                                    oGraphic8.DrawImage(bc, New Rectangle(0, 0, LargePhotoBitmap.Width,
+                                                LargePhotoBitmap.Height))
                                     oGraphic8.Dispose()
                                     PictureBox8.Refresh()
                                     PictureBox8.Visible = True

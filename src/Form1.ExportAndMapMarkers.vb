@@ -393,7 +393,7 @@ L0:
         End Try
     End Sub
 
-    Sub set_defaultrb5(gate As String, sel As String)
+    Sub set_gsx_highlights(gate As String, sel As String)
 
         'Call from draw
         Dim x() As String, i As Integer

@@ -230,7 +230,7 @@ Partial Public Class Form1
                 y = .Items.Count
             Next
         End With
-        add_lv4()
+        add_timeline_rows()
         get_issues()
 showcols:
         SetCursorDefault()
@@ -274,6 +274,6 @@ fin:
     End Sub
 
     Private Sub Copy_Click(sender As Object, e As EventArgs) Handles Copy.Click
-        copy_lv1()
+        copy_rows()
     End Sub
 End Class

@@ -4,7 +4,7 @@ Partial Public Class Form1
     'Required by the Windows Form Designer
 
     ''' <summary>
-    ''' Returns Nothing on every path; results go to the log list through add_lv9 instead.
+    ''' Returns Nothing on every path; results go to the log list through add_flight_rows instead.
     ''' </summary>
     Function get_live(s1 As String) As String
         If CheckBox5.Checked = True Then
@@ -60,7 +60,7 @@ Partial Public Class Form1
 
         Dim Url As String
         ' Bounds go in the order latmax, latmin, longmin, longmax, separated by encoded commas.
-        Url = DecodeIconData() & nocoms(latmax) & "%2C" & nocoms(latmin) & "%2C"
+        Url = get_feed_url() & nocoms(latmax) & "%2C" & nocoms(latmin) & "%2C"
         Url = Url & nocoms(longmin) & "%2C" & nocoms(longmax)
 
         Url = Url & "&satellite=1&mlat=1&flarm=1&adsb=1&gnd=1&air=1&vehicles=0&estimated=1&maxage=14400&gliders=1&stats=1"
@@ -74,7 +74,7 @@ Partial Public Class Form1
         objHTTP.Open("GET", Url, False)
         objHTTP.send()
         ' Errors are resumed, so Err.Number is checked here. On failure, s1 still holds the
-        ' coordinates when add_lv9 runs.
+        ' coordinates when add_flight_rows runs.
         If Err.Number = 0 AndAlso objHTTP.Status = 200 Then 'ok
             objStream.Type = 1
             objStream.Open
@@ -83,7 +83,7 @@ Partial Public Class Form1
         End If
         objStream = Nothing
         objHTTP = Nothing
-        add_lv9(s1, _airportCode)
+        add_flight_rows(s1, _airportCode)
         Exit Function
 er:
         Resume Next

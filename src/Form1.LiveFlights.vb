@@ -30,17 +30,17 @@ Partial Public Class Form1
     Private Sub FlightsList_ColumnClick(sender As Object, e As ColumnClickEventArgs) Handles FlightsList.ColumnClick
         Try
 
-            If e.Column = lvwColumnSorter9.SortColumn Then
+            If e.Column = lvwFlightsSorter.SortColumn Then
                 ' Invert sort order
-                If lvwColumnSorter9.Order = SortOrder.Ascending Then
-                    lvwColumnSorter9.Order = SortOrder.Descending
+                If lvwFlightsSorter.Order = SortOrder.Ascending Then
+                    lvwFlightsSorter.Order = SortOrder.Descending
                 Else
-                    lvwColumnSorter9.Order = SortOrder.Ascending
+                    lvwFlightsSorter.Order = SortOrder.Ascending
                 End If
             Else
                 ' Set new column to sort by, default to ascending order
-                lvwColumnSorter9.SortColumn = e.Column
-                lvwColumnSorter9.Order = SortOrder.Ascending
+                lvwFlightsSorter.SortColumn = e.Column
+                lvwFlightsSorter.Order = SortOrder.Ascending
             End If
 
             ' Perform sort
@@ -49,7 +49,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Public Sub add_lv9(ByVal s1 As String, ByVal curiata As String)
+    Public Sub add_flight_rows(ByVal s1 As String, ByVal curiata As String)
         Dim sb As Long
         Dim d() As String
         Dim b() As String
@@ -353,9 +353,9 @@ ex1:
         Try
             Dim nx As String
             nx = Application.StartupPath & "/system/imgs/clr.jpg"
-            Dim oldBitmap As Bitmap = _backgroundBitmap
+            Dim oldBitmap As Bitmap = TrafficPhotoBitmap
             Dim oldImage As Image = PictureBox5.Image
-            _backgroundBitmap = New Bitmap(PictureBox5.Width, PictureBox5.Height)
+            TrafficPhotoBitmap = New Bitmap(PictureBox5.Width, PictureBox5.Height)
             PictureBox5.SizeMode = PictureBoxSizeMode.Zoom
             PictureBox5.Image = Image.FromFile(nx)
             If oldBitmap IsNot Nothing Then oldBitmap.Dispose()
@@ -408,7 +408,7 @@ ex1:
 ex_:
         Resume Next
     End Function
-    Public Function DecodeIconData() As String
+    Public Function get_feed_url() As String
         Dim i As Integer
         Dim i1 As Integer
         Dim d As String = ""

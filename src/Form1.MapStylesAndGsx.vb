@@ -236,8 +236,8 @@ Partial Public Class Form1
 
     Private Sub PictureBox9_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox9.Paint
 
-        ' Nothing is painted until _backgroundBitmap is set.
-        If _backgroundBitmap Is Nothing Then Exit Sub
+        ' Nothing is painted until TrafficPhotoBitmap is set.
+        If TrafficPhotoBitmap Is Nothing Then Exit Sub
         e.Graphics.DrawImage(MapSnapshot, 0, 0)
 
     End Sub
@@ -471,14 +471,14 @@ Partial Public Class Form1
 
             End If
         Next
-        ' The output is kept in rtb5tmp as well as shown.
+        ' The output is kept in gsx_text as well as shown.
         msg = Replace(msg, "[GSX]", "")
         GsxRichTextBox.Text = msg
-        rtb5tmp = msg
+        gsx_text = msg
         s4 = Replace(s4, vbTab, "")
         If s4 = "" Then s4 = "-- not available --"
         Label35.Text = s4
-        set_defaultrb5(s4, s3)
+        set_gsx_highlights(s4, s3)
 
         ' Re-applies the active search text to the new output.
         If Trim(TextBox2.Text) <> "" Then search_txt(5)

@@ -96,8 +96,8 @@ noo:
         'Sorter für ListViews
         lvwColumnSorter = New ListViewColumnSorter()
         AllFlightsList.ListViewItemSorter = lvwColumnSorter
-        lvwColumnSorter9 = New ListViewColumnSorter()
-        FlightsList.ListViewItemSorter = lvwColumnSorter9
+        lvwFlightsSorter = New ListViewColumnSorter()
+        FlightsList.ListViewItemSorter = lvwFlightsSorter
 
         'Listview for METAR/TAFs
         get_lvcolumns(2)
@@ -174,7 +174,7 @@ noo:
         get_latest_simbrief()
 
         'Flightplan from Simbrief
-        get_simbrief(s)
+        get_flight_info(s)
 
         'Get METARs
         get_metar(s)
@@ -191,7 +191,7 @@ noo:
             Call disable_timer()
             srch = get_cpdlc()
             If srch <> "" Then
-                add_lv4()
+                add_timeline_rows()
                 TabControl1.SelectedIndex = 2   'Insert, bat-4.7.0+
                 tabs = 4
                 SetCursorDefault()
@@ -215,13 +215,13 @@ noo:
         _logData = Mid(s, g)
         SetCursorWait()
         s = Replace(s, vbCr, "")
-        add_lv1(s, rr, aa) 'rr: alle 10 lines, aa: 1=startup
+        add_atc_rows(s, rr, aa) 'rr: alle 10 lines, aa: 1=startup
         If oldlog = True Then MsgBox("Old log type no longer supported.")
-        add_lv4() 'METAR/TAFs/ATIS
+        add_timeline_rows() 'METAR/TAFs/ATIS
 
         'messages sent
         If _logData.Length > loglength Then
-            add_lv6()
+            add_route_rows()
             loglength = _logData.Length
         End If
 
@@ -283,7 +283,7 @@ err1:
     End Function
 
 
-    Public Sub get_callsignfeb(ByVal s2 As String)
+    Public Sub guess_callsign(ByVal s2 As String)
 
         'add callsign for campaign
         Dim i As Integer

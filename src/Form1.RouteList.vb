@@ -512,7 +512,7 @@ err:
 
     End Function
 
-    Public Sub add_lv6()
+    Public Sub add_route_rows()
 
         Dim x As Integer
         Dim y As Integer

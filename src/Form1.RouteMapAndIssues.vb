@@ -118,7 +118,7 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Lists the ATC rows whose instruction add_lv1 coloured Orange or OrangeRed in TextBox4, a
+    ''' Lists the ATC rows whose instruction add_atc_rows coloured Orange or OrangeRed in TextBox4, a
     ''' line each with its time.
     ''' </summary>
     Sub get_issues()
@@ -134,7 +134,7 @@ L0:
     ''' <summary>
     ''' Puts the selected rows of the list that opened menu1 on the clipboard, cells tab-separated.
     ''' </summary>
-    Sub copy_lv1()
+    Sub copy_rows()
         Dim lv As ListView = AtisList
         Select Case _menuSource
             Case 2 : lv = ContactList

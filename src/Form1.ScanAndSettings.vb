@@ -483,7 +483,7 @@ Partial Public Class Form1
         _logVersion = 0
         trafdep = ""
         trafdst = ""
-        rtb5tmp = ""
+        gsx_text = ""
 
         enroute = 0
         plon = 0
@@ -494,7 +494,7 @@ Partial Public Class Form1
         Label26.Visible = False
         textbox1.Text = ""
         callsign = ""
-        lv1_len = 0
+        instr_count = 0
         Label24.Text = "---"
         Label22.Text = "Departures"
         Label21.Text = "Arrivals"
@@ -518,8 +518,8 @@ Partial Public Class Form1
         ' New sorter instances drop any column and order chosen for the previous log.
         lvwColumnSorter = New ListViewColumnSorter()
         AllFlightsList.ListViewItemSorter = lvwColumnSorter
-        lvwColumnSorter9 = New ListViewColumnSorter()
-        FlightsList.ListViewItemSorter = lvwColumnSorter9
+        lvwFlightsSorter = New ListViewColumnSorter()
+        FlightsList.ListViewItemSorter = lvwFlightsSorter
         Label19.Text = "Missing Liveries:0"
         Label20.Text = "Available liveries"
         RadioButton3.Checked = True

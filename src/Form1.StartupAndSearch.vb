@@ -9,7 +9,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim pth, taxiwaySign As String, aa As Integer
+        Dim pth, argValue As String, aa As Integer
 
         curvers = "4.67"
         cap("")
@@ -151,17 +151,17 @@ Partial Public Class Form1
 
         End If
         ' An argument is either "path" or "path=value". For example, "c:\x\a.log=B2" gives the
-        ' path "c:\x\a.log" and taxiwaySign "B2". Only paths containing ".log" are loaded, each
+        ' path "c:\x\a.log" and argValue "B2". Only paths containing ".log" are loaded, each
         ' one as a new flight, and each is added to the recent-files menu.
         For Each s In My.Application.CommandLineArgs
 
             Dim ind As Integer = s.IndexOf("=")
             If ind < 0 Then
                 pth = s
-                taxiwaySign = ""
+                argValue = ""
             Else
                 pth = s.Substring(0, ind)
-                taxiwaySign = s.Substring(ind + 1)
+                argValue = s.Substring(ind + 1)
             End If
             ' The path is lower-cased before the ".log" test, so the extension test ignores case.
             pth = LCase(pth)
@@ -505,13 +505,13 @@ L0:
         End If
         Select Case tabs
             Case 1
-                search_lv1(0)
+                search_list(0)
             Case 2
-                search_lv1(1)
+                search_list(1)
             Case 3
-                search_lv1(8)
+                search_list(8)
             Case 11
-                search_lv1(11)
+                search_list(11)
             Case 12
                 ' The saved unhighlighted text is restored first, so highlights from the previous
                 ' search do not build up.
@@ -520,10 +520,10 @@ L0:
                     .ForeColor = Color.White
                     .SelectionColor = .ForeColor
 
-                    .Text = rtb5tmp
+                    .Text = gsx_text
                 End With
 
-                set_defaultrb5("", "")
+                set_gsx_highlights("", "")
 
                 search_txt(5)
         End Select
@@ -551,7 +551,7 @@ L0:
     ''' every hit and counts the matching rows in b. scnt picks which matching row to scroll to, so
     ''' repeated searches step through the matches.
     ''' </summary>
-    Sub search_lv1(aa As Integer)
+    Sub search_list(aa As Integer)
         Dim a As Integer, b As Integer, e As Integer, f As Integer, fnd As Boolean
         Dim d As Integer = 3, g As String = ""
         Dim hx As Object = AtisList

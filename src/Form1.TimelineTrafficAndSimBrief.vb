@@ -55,11 +55,11 @@ Partial Public Class Form1
     End Sub
 
     Private Sub TALTAREXDiscordToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles TALTAREXDiscordToolStripMenuItem.Click
-        Dim strStartExe As String
-        strStartExe = "https://discord.com/invite/beyondatc"
+        Dim url As String
+        url = "https://discord.com/invite/beyondatc"
         Try
             ' Opens with the default handler; a failure is ignored.
-            System.Diagnostics.Process.Start(strStartExe)
+            System.Diagnostics.Process.Start(url)
         Catch ex As Exception
         End Try
     End Sub
@@ -80,7 +80,7 @@ Partial Public Class Form1
         get_player(1)
     End Sub
 
-    Private Sub add_lv4()
+    Private Sub add_timeline_rows()
         Dim imageList As New ImageList()
 
         On Error GoTo eek
@@ -618,8 +618,8 @@ eek:
                     client.DownloadFile(fle, pth)
                 End If
             End If
-            If Not _bitmapSeven Is Nothing Then _bitmapSeven.Dispose()
-            _bitmapSeven = New Bitmap(PictureBox7.Width, PictureBox7.Height)
+            If Not SimBriefImageBitmap Is Nothing Then SimBriefImageBitmap.Dispose()
+            SimBriefImageBitmap = New Bitmap(PictureBox7.Width, PictureBox7.Height)
             PictureBox7.SizeMode = PictureBoxSizeMode.Zoom
             ' Image.FromFile keeps the file open while the image is in use, so the cached copy
             ' cannot be replaced while it is shown; the image it replaces is disposed.
@@ -627,10 +627,10 @@ eek:
             PictureBox7.Image = Image.FromFile(pth)
             If Not oldImage Is Nothing Then oldImage.Dispose()
 
-            Dim dc As Graphics = Graphics.FromImage(_bitmapSeven)
-            dc.DrawImage(_bitmapSeven, 0, 0)
-            PictureBox7.Width = _bitmapSeven.Width
-            PictureBox7.Height = _bitmapSeven.Height
+            Dim dc As Graphics = Graphics.FromImage(SimBriefImageBitmap)
+            dc.DrawImage(SimBriefImageBitmap, 0, 0)
+            PictureBox7.Width = SimBriefImageBitmap.Width
+            PictureBox7.Height = SimBriefImageBitmap.Height
             dc.Dispose()
             PictureBox7.Invalidate()
         Catch ex As Exception

@@ -89,7 +89,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ListBox4_MouseDown(sender As Object, e As MouseEventArgs) Handles ListBox4.MouseDown
-        search_lv1(20)
+        search_list(20)
     End Sub
     ''' <summary>
     ''' The result is shown in message boxes; the returned string is never filled.

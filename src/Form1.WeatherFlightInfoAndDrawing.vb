@@ -144,7 +144,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Sub get_simbrief(ByVal s1 As String)
+    Sub get_flight_info(ByVal s1 As String)
         Dim j As Long, s As String, k As String, msg As String = ""
         ' Any failing statement is skipped. Examples are Substring on a type code shorter than the
         ' requested length, or a missing ComboBox2 item.
@@ -387,7 +387,7 @@ err11:
     End Function
 
     Private Sub PictureBox7_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox7.Paint
-        If Not _bitmapSeven Is Nothing Then e.Graphics.DrawImage(_bitmapSeven, 0, 0)
+        If Not SimBriefImageBitmap Is Nothing Then e.Graphics.DrawImage(SimBriefImageBitmap, 0, 0)
     End Sub
 
     Private Sub PictureBox1_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox1.Paint
@@ -406,11 +406,11 @@ err11:
         If Not LegendBitmap Is Nothing Then e.Graphics.DrawImage(LegendBitmap, 0, 0)
     End Sub
     Private Sub PictureBox6_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox6.Paint
-        If Not _bitmapSix Is Nothing Then e.Graphics.DrawImage(_bitmapSix, 0, 0)
+        If Not PhotoThumbnailBitmap Is Nothing Then e.Graphics.DrawImage(PhotoThumbnailBitmap, 0, 0)
     End Sub
 
     Private Sub PictureBox8_Paint(sender As Object, e As PaintEventArgs) Handles PictureBox8.Paint
-        If Not _bitmapEight Is Nothing Then e.Graphics.DrawImage(_bitmapEight, 0, 0)
+        If Not LargePhotoBitmap Is Nothing Then e.Graphics.DrawImage(LargePhotoBitmap, 0, 0)
     End Sub
 
     Sub cap(ByVal f As String)
@@ -491,7 +491,7 @@ err11:
         copy_map()
         parse_log(curf, 0)
         calc_route(0)
-        add_lv6()
+        add_route_rows()
         plot_route()
         chk_traffic(False)
         _fileSizeBytes = fLength
@@ -518,7 +518,7 @@ err11:
     Public Sub New()
         _logData = ""
         curf = ""
-        rtb5tmp = ""
+        gsx_text = ""
         ' This holds eight recent-file entries, indices 0 to 7.
         _recentFiles = New String(7) {}
         parking = ""
@@ -539,8 +539,8 @@ err11:
         ' The sorters are assigned after InitializeComponent, which builds the form's controls.
         lvwColumnSorter = New ListViewColumnSorter()
         AllFlightsList.ListViewItemSorter = lvwColumnSorter
-        lvwColumnSorter9 = New ListViewColumnSorter()
-        FlightsList.ListViewItemSorter = lvwColumnSorter9
+        lvwFlightsSorter = New ListViewColumnSorter()
+        FlightsList.ListViewItemSorter = lvwFlightsSorter
         ExtractLogos()
     End Sub
 End Class

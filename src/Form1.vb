@@ -31,8 +31,7 @@ Partial Public Class Form1
     Dim scnt As Integer
     Dim _searchActive As Boolean
     Dim ptyp As Integer
-    Dim l6 As Boolean
-    Dim rtb5tmp, ofp As String
+    Dim gsx_text, ofp As String
     Dim yescols As Boolean
     Dim _appDataPath As String
     Dim _menuSource As Integer
@@ -46,13 +45,13 @@ Partial Public Class Form1
     ''' Each Bitmap owns native GDI+ memory. Replacing a field without calling Dispose on the old
     ''' image leaves that memory held until finalization.
     ''' </summary>
-    Dim BarChartBitmap, _bitmapTwentyTwo, LegendBitmap As System.Drawing.Bitmap
+    Dim BarChartBitmap, LegendBitmap As System.Drawing.Bitmap
     Dim ap_latlon As String
     Dim start24, parking As String
     Dim yatc, xatc As Single
     Dim WaypointSymbol As String
     Dim logdat As String
-    Dim dtmp As Boolean
+    Dim backspaced As Boolean
     ''' <summary>
     ''' String fields start as Nothing. VB's = and Len treat Nothing like an empty string, but
     ''' calling a member such as .Length on it throws NullReferenceException.
@@ -78,7 +77,7 @@ Partial Public Class Form1
     Dim pthenv As String
     Dim symalt As String
     Dim _newFlight As Boolean
-    Dim lv1_len, lv1_len2, lv1_len3 As Integer
+    Dim instr_count, speech_count, atis_count As Integer
     Dim plat, plon As Single
     Dim has_map As Boolean
     ''' <summary>
@@ -119,7 +118,7 @@ Partial Public Class Form1
     Dim _airportCode As String
     Dim enroute As Integer
     Dim bmp As System.Drawing.Bitmap
-    Dim _bitmapSix As System.Drawing.Bitmap
+    Dim PhotoThumbnailBitmap As System.Drawing.Bitmap
     Dim exp As Boolean
     Dim _searchPending As Long
     ''' <summary>
@@ -127,9 +126,9 @@ Partial Public Class Form1
     ''' heading.
     ''' </summary>
     Dim _runwayHeading2 As Single
-    Dim _backgroundBitmap As Bitmap
+    Dim TrafficPhotoBitmap As Bitmap
     Dim _flightPlan As String
-    Dim _bitmapSeven, _bitmapEight As System.Drawing.Bitmap
+    Dim SimBriefImageBitmap, LargePhotoBitmap As System.Drawing.Bitmap
     Dim pth_sim As String
     Dim sima As Integer
     Dim sim_txt As String
@@ -246,7 +245,7 @@ Partial Public Class Form1
     Friend WithEvents SeeAllErrorsToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripMenuItem18 As ToolStripMenuItem
     Dim lvwColumnSorter As ListViewColumnSorter
-    Dim lvwColumnSorter9 As ListViewColumnSorter
+    Dim lvwFlightsSorter As ListViewColumnSorter
     Friend WithEvents CSVToolStripMenuItem1 As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
     Friend WithEvents GSXMapperToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem

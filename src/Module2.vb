@@ -149,12 +149,12 @@ L0:
     Public Function ftrim(ss As String, aa As Integer) As String
         On Error Resume Next
 
-        Dim struppercorn As Long
+        Dim slashPos As Long
 
         Dim namefile As String
-        struppercorn = InStrRev(ss, "\", , vbBinaryCompare)
+        slashPos = InStrRev(ss, "\", , vbBinaryCompare)
         namefile = ""
-        If struppercorn > 0 Then namefile = Mid(ss, struppercorn + 1)
+        If slashPos > 0 Then namefile = Mid(ss, slashPos + 1)
         If aa = 1 Then
             ftrim = namefile
         Else

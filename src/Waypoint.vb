@@ -1,5 +1,5 @@
 ''' <summary>
-''' One route-list row as add_lv6 records it: the time text, the altitude and the speed.
+''' One route-list row as add_route_rows records it: the time text, the altitude and the speed.
 ''' </summary>
 Public Class Waypoint
     Public Property Time As String

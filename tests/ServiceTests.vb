@@ -53,7 +53,7 @@ Public Class ServiceTests
                         f.FlightsList.SelectedItems.Clear()
                         f.FlightsList.Items(row).Selected = True
                         Raise(f.FlightsList, "OnMouseUp", Mouse(2, 2))
-                        Dim pic As Bitmap = Fld(f, "_backgroundBitmap")
+                        Dim pic As Bitmap = Fld(f, "TrafficPhotoBitmap")
                         Return pic.GetPixel(pic.Width \ 2, pic.Height \ 2).A
                     End Function
         Assert.Equal(255, photo(0)) ' G-EUUA
@@ -198,7 +198,7 @@ Public Class ServiceTests
         Dim feed = File.ReadAllText(Path.Combine(Data, "c-feed.json"))
         Dim f As Form1 = Start(Settings())
         ' Light types, P types, gliders, A1 types and records without a flight are left out.
-        f.add_lv9(feed, "LHR")
+        f.add_flight_rows(feed, "LHR")
         Assert.Equal("BA432,LH905,FR1234", Rows(f.FlightsList, 6))
         Assert.Equal("British Airways,Lufthansa,Ryanair", Rows(f.FlightsList, 8))
         ' Boards of LHR: flight, the other airport's name, airline.
@@ -206,16 +206,16 @@ Public Class ServiceTests
         Assert.Equal("LH905|Frankfurt|Lufthansa", Rows(f.DepartureList, -1))
         ' The departure or destination runway view shows every type.
         f.CheckBox7.Checked = True
-        f.add_lv9(feed, "")
+        f.add_flight_rows(feed, "")
         Assert.Equal("BA432,LH905,FR1234,GB1,PA1,GL1,HL1", Rows(f.FlightsList, 6))
         f.CheckBox7.Checked = False
-        f.add_lv9("{""bounds"":[1,0,0,1],""total"":0}", "")
+        f.add_flight_rows("{""bounds"":[1,0,0,1],""total"":0}", "")
         Assert.Equal("NO LIVE TRAFFIC", Rows(f.FlightsList, 8))
 
         ' En route (the flight is cruising): only aircraft above 1000 ft.
         f = Start(Settings(1, Path.Combine(Data, "c-cruise.log")))
         f.Button1.PerformClick()
-        f.add_lv9(feed, "")
+        f.add_flight_rows(feed, "")
         Assert.Equal("LH905,FR1234", Rows(f.FlightsList, 6))
         Assert.Equal("en route", f.Label24.Text)
     End Sub
