@@ -59,7 +59,7 @@ Partial Public Class Form1
         atis_count = d2
         ' Removing CR leaves lines split on LF without a trailing CR, so tests such as
         ' EndsWith(".") below see the real last character.
-        s2 = Replace(s2, Chr(13), "")
+        s2 = Replace(s2, vbCr, "")
 
 
         get_lvcolumns(1)
@@ -100,7 +100,7 @@ Partial Public Class Form1
                 If b2 > 0 Then
 
                     tt2 = Mid(tt2, f2)
-                    f2 = InStr(tt2, Chr(10))
+                    f2 = InStr(tt2, vbLf)
                     If f2 > 0 Then
                         tt2 = tt2.Substring(0, f2 - 1)
                         z = Split(tt2, " ")
@@ -134,7 +134,7 @@ Partial Public Class Form1
         b2 = InStr(lr, "set freq")
         If b2 > 0 Then
             s = Mid(s2, 1000)
-            b2 = InStr(s, Chr(10))
+            b2 = InStr(s, vbLf)
             If b2 > 0 Then
                 s = s.Substring(1, b2 - 1)
                 z = Split(s, " ")
@@ -150,7 +150,7 @@ Partial Public Class Form1
         b2 = InStrRev(tt2, "updated to")
         If b2 > 0 Then
             tt2 = Mid(s2, b2, 100)
-            b2 = InStr(tt2, Chr(10))
+            b2 = InStr(tt2, vbLf)
             If b2 > 0 Then
                 tt2 = tt2.Substring(0, b2 - 1)
             End If
@@ -159,7 +159,7 @@ Partial Public Class Form1
         b2 = InStr(s2, "SimBrief")
         If b2 > 0 Then s2 = Mid(s2, b2)
 
-        z = Split(s2, Chr(10))
+        z = Split(s2, vbLf)
         b1 = 0
 
         ' f3 and cl2 are not reset for each line except cl2 = 2 below. A line matching no keyword
@@ -550,7 +550,7 @@ Partial Public Class Form1
                                             If b2 > 0 Then
                                                 e2 = Trim(Mid(lr, b2 + 1))
                                                 e2 = Char.ToUpper(e2(0)) & e2.Substring(1)
-                                                TextBox12.Text = TextBox12.Text & e2 & Chr(13) & Chr(10)
+                                                TextBox12.Text = TextBox12.Text & e2 & vbCrLf
                                             End If
 
                                             fr1 = get_fl(.Items(b1).SubItems(6).Text)

@@ -83,8 +83,8 @@ Partial Public Class Form1
         get_errors(curf, 0)
     End Sub
     Private Sub Form1_KeyPress(sender As Object, e As KeyPressEventArgs) Handles Me.KeyPress
-        ' Backspace (character code 8) sets backspaced.
-        If Asc(e.KeyChar.ToString) = 8 Then
+        ' Backspace sets backspaced.
+        If e.KeyChar = vbBack Then
             backspaced = True
         End If
     End Sub
@@ -166,9 +166,9 @@ Partial Public Class Form1
 
                 Select Case aa
                     Case 0
-                        ss1 = ss1 & parsetraf(s(i), aa) & Chr(13) & Chr(10)
+                        ss1 = ss1 & parsetraf(s(i), aa) & vbCrLf
                     Case 1
-                        ss1 = ss1 & parsetraf(s(i), aa) & Chr(13) & Chr(10)
+                        ss1 = ss1 & parsetraf(s(i), aa) & vbCrLf
                 End Select
             Next
             no_livery()
@@ -524,7 +524,7 @@ L2:
         If i2 > 0 Then
             s = Split(_logData, vbCrLf)
         Else
-            s = Split(_logData, Chr(10))
+            s = Split(_logData, vbLf)
         End If
         ' Only logs with version 1 are scanned for missing liveries.
         If _logVersion = 1 Then
@@ -536,7 +536,7 @@ L2:
                     n = s(i)
 
                     n = Replace(n, "found for", "")
-                    i2 = InStr(n, Chr(10))
+                    i2 = InStr(n, vbLf)
                     If i2 > 0 Then
                         n = Trim(n.Substring(0, i2 - 1))
                     End If

@@ -57,7 +57,7 @@ Partial Public Class Form1
         With AtisList
             For x = 1 To UBound(coms) - 1
                 colr = False
-                cols = Split(coms(x), Chr(9))
+                cols = Split(coms(x), vbTab)
                 ' y must equal the index of the item just added. It starts at 0, so the list has
                 ' to be empty before the loop, and it follows the item count, so a blank line that
                 ' adds no item does not move it.

@@ -300,7 +300,7 @@ Partial Public Class Form1
             s = Split(s9, vbCrLf)
             ' Without the timer, views 4 and up only rebuild whbat and return early, leaving
             ' bounds, centre and zoom unchanged.
-            If aa < 4 Or Timer1.Enabled = -1 Then
+            If aa < 4 Or Timer1.Enabled = True Then
 
                 wpbat = ""
                 maxh = 0
@@ -373,7 +373,7 @@ Partial Public Class Form1
                     End If
 
                 Next
-                If Timer1.Enabled = -1 Then
+                If Timer1.Enabled = True Then
 
                     whbat = ""
                     For x = 0 To UBound(s)
@@ -469,7 +469,7 @@ Partial Public Class Form1
         If xx > m Then m = xx
 
         ' Zoom and centre choice only change for a new flight, so a running view keeps its zoom.
-        If _newFlight = -1 Then
+        If _newFlight = True Then
             Select Case aa
                 Case 0, 1
 
@@ -501,7 +501,7 @@ Partial Public Class Form1
 
         End If
 
-        If aa < 4 And CheckBox9.Checked = -1 Then get_traffic(aa)
+        If aa < 4 And CheckBox9.Checked = True Then get_traffic(aa)
 
         Exit Function
 err:
@@ -526,7 +526,7 @@ err:
 
         ' While the timer runs, the list is rebuilt only when the item count has changed since the
         ' last build.
-        If Timer1.Enabled = -1 Then
+        If Timer1.Enabled = True Then
 
             If _lastListCount = AtisList.Items.Count Then Exit Sub
 

@@ -541,7 +541,7 @@ L0:
     Private Sub TextBox2_KeyPress(sender As Object, e As KeyPressEventArgs) Handles TextBox2.KeyPress
         Try
 
-            If Asc(e.KeyChar.ToString) = 13 Then Button5.PerformClick()
+            If e.KeyChar = vbCr Then Button5.PerformClick()
         Catch
 
         End Try

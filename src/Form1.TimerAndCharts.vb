@@ -22,7 +22,7 @@ Partial Public Class Form1
         ' With no route loaded, load one first and stop if lets_go reports 0. do_timer(0) then
         ' calls lets_go(0) itself again before starting.
         If wpbat = "" Then
-            If lets_go(0) = 0 Then
+            If lets_go(0) = False Then
                 Exit Sub
             End If
         End If
@@ -66,7 +66,7 @@ eh:
             Dim ap As String = ""
             ap = ComboBox1.Text
             ' With aa = 0, lets_go(0) runs before starting, and a 0 result leaves the timer off.
-            If aa = 0 Then If lets_go(0) = 0 Then Exit Sub
+            If aa = 0 Then If lets_go(0) = False Then Exit Sub
             If InStr(ap, "min") > 0 Then
                 ap = Replace(ap, " min", "")
                 ' "5 min" gives 5 * 60 * 1000 = 300000 ms and "30 sec" gives 30000 ms. Any other
@@ -336,7 +336,7 @@ eh:
             End If
         End If
         If whbat = "" Then Exit Sub
-        If map_ok = 0 Then PictureBox2.Invalidate()
+        If map_ok = False Then PictureBox2.Invalidate()
         WaypointFlightList = Replace(WaypointFlightList, "[lat:", "")
         WaypointFlightList = Replace(WaypointFlightList, "lon:", "")
         WaypointFlightList = Replace(WaypointFlightList, "$ ", "$")
@@ -602,7 +602,7 @@ eh:
             ' Nothing happens while plat is 0.
             If plat = 0 Then Exit Sub
             If CheckBox4.Checked = True Then
-                If get_latest_simbrief() = 0 Then Exit Sub
+                If get_latest_simbrief() = False Then Exit Sub
                 ' If no SimBrief waypoint data arrived, the box is unchecked instead of drawing
                 ' without it.
                 If WaypointSymbol = "" Then

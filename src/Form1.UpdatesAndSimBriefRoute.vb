@@ -121,8 +121,7 @@ Partial Public Class Form1
 
         If dec_(curvers) < dec_(vn) Then
             res = MsgBox("Update is available:" + vn + vbCrLf + vbCrLf + "Download update?", MsgBoxStyle.YesNo)
-            ' 6 is the Yes answer of the message box.
-            If res = 6 Then
+            If res = MsgBoxResult.Yes Then
                 url = "https://www.flightsimtools.example/osm/taltarex.html"
                 Try
                     Process.Start(url)

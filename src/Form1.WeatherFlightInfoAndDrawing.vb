@@ -35,7 +35,7 @@ Partial Public Class Form1
                 ' becomes "-05/-10".
                 h = Replace(h, "m", "-")
                 cld = Split(h, "/")
-                If sky Then gts &= h & Chr(13) & Chr(10) ' is tempo
+                If sky Then gts &= h & vbCrLf ' is tempo
             End If
             ' This cannot fail on length, because empty tokens were skipped above.
             If h.Substring(0, 1) = "q" Or h.Substring(0, 1) = "a" Then cld = Split(h, "/")
@@ -43,12 +43,12 @@ Partial Public Class Form1
                 cvis = dec_(h)
                 ' There are 5280 feet in a statute mile.
                 If InStr(h, "sm") > 0 Then cvis = cvis * 5280
-                If sky Then gts &= h & Chr(13) & Chr(10) ' is tempo
+                If sky Then gts &= h & vbCrLf ' is tempo
             End If
 
             If InStr(h, "kt") > 0 Then
                 If sky Then
-                    gts &= h & Chr(13) & Chr(10) ' is tempo
+                    gts &= h & vbCrLf ' is tempo
                 Else
                     ' This drops "kt". Reading from the fourth character skips the three direction
                     ' digits, so "27015kt" passes "15".
@@ -160,7 +160,7 @@ Partial Public Class Form1
         If j > 0 Then
             ' 18 is the length of "FLIGHT INFORMATION".
             s = Mid(s1, j + 18)
-            s = Replace(s, Chr(13), "")
+            s = Replace(s, vbCr, "")
             Dim arr = Split(s, vbLf)
             Dim i As Integer
             msg = get_txt(s, "Arrival Runway")
@@ -216,7 +216,7 @@ Partial Public Class Form1
 
             msg = ""
             For i = 0 To UBound(arr)
-                msg &= arr(i) & Chr(13) & Chr(10) & Chr(13) & Chr(10)
+                msg &= arr(i) & vbCrLf & vbCrLf
                 ' Lower-casing is only for the end-marker test, so msg keeps the original case.
                 ' The marker line itself is included.
                 arr(i) = LCase(arr(i))
@@ -292,7 +292,7 @@ err11:
                 End If
                 j = InStr(s, ":")
                 If j > 0 Then s = Mid(s, j + 1)
-                s = Replace(s, Chr(13), "")
+                s = Replace(s, vbCr, "")
             End If
         Catch ex As Exception
         End Try
