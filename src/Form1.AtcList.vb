@@ -9,15 +9,13 @@ Partial Public Class Form1
         Dim a_, hh, f2, tw, wi2, ii, ii4, zz1, cl2, b1 As Integer
         Dim b2 As Long, c2 As Long, d2 As Long
         Dim z(), bb1(), parts() As String
-        Dim lr, s, asp, tt2, e2, fr1, t1, fr_c, curr, curcont, prevpos As String
+        Dim lr, s, asp, tt2, e2, fr1, t1, fr_c, curr As String
         Dim f3, L1, vsb, ongnd1, taxiing_ As Boolean
         Dim tx, zz, txsp, speed As Single
         Dim b1_, b2_, b3_ As Byte
 
         fr1 = ""
         curr = ""
-        prevpos = ""
-        curcont = ""
         tt2 = ""
         b1_ = 180
         b2_ = 180
@@ -681,7 +679,6 @@ Partial Public Class Form1
                                         End If
 
                                         txsp = speed
-                                        curcont = curr
                                         ii += 1
                                     End If
                                     If InStr(lr, "wind check") > 0 Or InStr(lr, "radio check") > 0 Then

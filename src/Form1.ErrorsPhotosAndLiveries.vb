@@ -179,7 +179,6 @@ Partial Public Class Form1
     End Sub
     Sub show_pic(ByVal aa As Integer, ByVal reg As String)
         Dim it As Integer
-        Dim ss As String
         Dim sa() As String
         Dim ss2 As Long
         Dim m As Single = 0.0
@@ -199,7 +198,6 @@ Partial Public Class Form1
         Dim url2, urz As String
 
         url2 = "https://www.planespotters.net/photos/reg/" & reg
-        ss = ""
         ' A blank registration shows the no-photo image without any network request.
         If Trim(reg) = "" Then
             MsgBox("Registration unavailable.")
@@ -456,14 +454,12 @@ L2:
     End Sub
     Private Sub AllFlightsList_DoubleClick(sender As Object, e As EventArgs) Handles AllFlightsList.DoubleClick
         Dim i0 As Integer = -1
-        Dim t As String
         Try
             Dim i As Integer
             With AllFlightsList
                 For i = 0 To .Items.Count - 1
                     If .Items(i).Selected Then
                         i0 = i
-                        t = Trim(.Items(i).SubItems(0).Text)
                         Exit For
                     End If
                 Next
@@ -471,7 +467,6 @@ L2:
                 .SelectedItems.Clear()
             End With
             If i0 < 0 Then Exit Sub
-            t = Trim(Mid(t, 4))
         Catch ex As Exception
         End Try
     End Sub
@@ -513,11 +508,10 @@ L2:
         Dim it As Integer
         ' Any failing statement is skipped and the loop continues.
         On Error GoTo L0
-        Dim ss As String = ""
         Dim s() As String
         Dim i As Integer
         Dim n As String
-        Dim i2, i3 As Integer
+        Dim i2 As Integer
         Dim phase As Integer
         Dim si() As String
         i2 = InStr(_logData, vbCrLf)
@@ -573,23 +567,19 @@ L2:
                         ' The row index "it" counts from 0, so rows added here line up only if the
                         ' list starts empty.
                         AllFlightsList.Items(it).SubItems.Add(si(0))
-                        i3 = 0
                         i2 = InStr(n, "from")
                         If i2 > 0 Then
                             n2 = Mid(n, i2 + 5)
-                            i3 = 1
                         End If
                         i2 = InStr(n, "heading")
                         If i2 > 0 Then
                             n2 = Mid(n, i2 + 8)
-                            i3 = 1
                         End If
                         ' The last match wins, so " at" overrides "heading", which overrides
                         ' "from". With no match, n2 keeps the text after "type".
                         i2 = InStr(n, " at")
                         If i2 > 0 Then
                             n2 = Mid(n, i2)
-                            i3 = 1
                         End If
                         If phase = 0 Then n = "Departing"
                         If phase = 1 Then n = "Enroute"

@@ -10,7 +10,6 @@ Imports System.IO.Compression
 Imports System.Threading
 Imports System.Data.SqlTypes
 Imports System.Math
-Imports System.ComponentModel.Design.ObjectSelectorEditor
 Imports System.ComponentModel
 Imports System.Security.Principal
 Imports System.Threading.Thread
@@ -198,9 +197,8 @@ Partial Public Class Form1
         If ListBox1.SelectedItem Is Nothing Then Exit Sub
         s1 = gsxpth + "\" + ListBox1.SelectedItem.ToString
 
-        Dim i As Long
         ' Shell does not like path names with spaces so enclose in quotes
-        i = Shell("NOTEPAD.EXE """ + s1 + """", AppWinStyle.NormalFocus)
+        Shell("NOTEPAD.EXE """ + s1 + """", AppWinStyle.NormalFocus)
 
     End Sub
     Private Sub AtisList_MouseClick(sender As Object, e As MouseEventArgs) Handles AtisList.MouseClick
@@ -208,7 +206,6 @@ Partial Public Class Form1
         'Selected item from ListView1 (ATC)
 
         Dim l1 As Integer
-        Dim zl As String, zr As Process
 
         l1 = AtisList.SelectedIndices(0)
 
@@ -707,7 +704,6 @@ L0:
                 ' update traffic
                 s1 = Mid(s1, 2)
 
-                Dim aircrafts() As String = Split(s1, "/")
                 ' Traffic markers refresh the live data and redraw, then return without showing
                 ' the label or picture.
                 get_live(s1) : plot_gmap() : Exit Sub

@@ -74,8 +74,6 @@ x:
         Dim i As Integer
         Dim d1 As String
         Dim s As String
-        Dim s1 As String
-        s1 = ""
         s = ""
         t = InStr(ss, "to FL")
         d1 = ""

@@ -20,7 +20,6 @@ Partial Public Class Form1
         ' try to open a file and, if it exists, import into the listview
         On Error GoTo fin
         Dim tx, coms() As String
-        Dim colw As Boolean
         curf = f
         SetCursorWait()
         ListBox4.Items.Clear()
@@ -42,9 +41,8 @@ Partial Public Class Form1
         Dim y, ui As Integer
         Dim s As String
         Dim qt As Boolean
-        Dim apron, frq As String
+        Dim apron As String
         Dim cols() As String
-        frq = ""
         ' The shade is kept across rows, so each message keeps the flight phase of the last one
         ' that changed it.
         Dim rbg As Byte = 180
@@ -80,11 +78,9 @@ Partial Public Class Form1
                     .Items(y).SubItems.Add(cols(5))
                 End If
 
-                colw = False
                 ' "t" lines reach the contact list even when colours are off. The other types set
                 ' colr only when yescols is True.
                 If cols(0) = "t" Then
-                    colw = True
                     colr = True
                 End If
                 If yescols = True Then
@@ -242,9 +238,7 @@ fin:
 
     Function get_lat(zoom As Integer, ytil As Double) As Double
         ' get latitude from tile
-        Dim n As Long
         Dim angle, lat, sh, tmp1, tmp2 As Double
-        n = (2 ^ zoom)
         ' Inverse Web Mercator: lat = atan(sinh(pi*(1 - 2*y/2^zoom))). With zoom 1 and ytil 1,
         ' angle = 0, so lat = 0. With ytil 0, lat ≈ 85.05.
         angle = Math.PI * (1 - 2 * ytil / (2 ^ zoom))

@@ -34,8 +34,7 @@ Partial Public Class Form1
         Dim longmin As Single
         Dim longmax As Single
         latitude = Math.Round(dec_(locs(0)), 5)
-        Dim degrees As Single = 0.5
-        degrees = 0.1
+        Dim degrees As Single = 0.1
         If enroute = True Then
             degrees = 1
             Label24.Text = "en route"

@@ -90,7 +90,7 @@ Partial Public Class Form1
             End If
 
             stop_timer()
-            Dim s1 As String = "", s2 As String, f1 As String
+            Dim s1 As String = "", s2 As String
             ' Name pattern: archive folder\yyyy-MM-dd(DEP-DEST).log.
             s1 = archpth & "\" & Date.Now.ToString("yyyy-MM-dd")
             s2 = Label6.Text 'dep
@@ -547,10 +547,9 @@ nogsx:
     End Sub
 
     Function get_parkingsystem(s1 As String) As String
-        Dim s2 As String
         Dim splt() As String
         Dim ss As String
-        Dim i As Integer, ix As Integer = 0
+        Dim i As Integer
         Dim m2() As String
         ' This rewrites the shared parking text, and the change stays for every later header
         ' lookup.

@@ -77,7 +77,6 @@ noo:
     Public Sub parse_log(ByVal f As String, ByVal aa As Integer)
 
         Dim rr As Boolean
-        Dim ss As String = ""
         On Error GoTo err1
 
         curf = f 'curr.file

@@ -703,12 +703,6 @@ err:
 
     Public Sub PictureBox1_MouseWheel(sender As Object, e As MouseEventArgs)
 
-        Dim l As Boolean
-
-        l = Timer1.Enabled
-
-        Dim s() As String
-
     End Sub
 
     <Runtime.CompilerServices.MethodImpl(Runtime.CompilerServices.MethodImplOptions.NoInlining Or Runtime.CompilerServices.MethodImplOptions.NoOptimization)>

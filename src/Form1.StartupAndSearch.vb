@@ -9,7 +9,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Dim pth, argValue As String, aa As Integer
+        Dim pth As String, aa As Integer
 
         curvers = "4.67"
         cap("")
@@ -151,17 +151,15 @@ Partial Public Class Form1
 
         End If
         ' An argument is either "path" or "path=value". For example, "c:\x\a.log=B2" gives the
-        ' path "c:\x\a.log" and argValue "B2". Only paths containing ".log" are loaded, each
+        ' path "c:\x\a.log"; the value is not used. Only paths containing ".log" are loaded, each
         ' one as a new flight, and each is added to the recent-files menu.
         For Each s In My.Application.CommandLineArgs
 
             Dim ind As Integer = s.IndexOf("=")
             If ind < 0 Then
                 pth = s
-                argValue = ""
             Else
                 pth = s.Substring(0, ind)
-                argValue = s.Substring(ind + 1)
             End If
             ' The path is lower-cased before the ".log" test, so the extension test ignores case.
             pth = LCase(pth)
@@ -180,7 +178,7 @@ Partial Public Class Form1
         Next
 
         If pth_lts = "" Then
-            If pth_lts = "" Then pth_lts = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\AppData\Roaming\fsltl-trafic-injector\logs\fsltl-traffic.log"
+            pth_lts = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\AppData\Roaming\fsltl-trafic-injector\logs\fsltl-traffic.log"
 
         End If
         ' When no GSX folder is set, it defaults to the current user's roaming profile path.
@@ -614,8 +612,6 @@ L0:
         g = Trim(g)
 
         _searchActive = True
-        Dim jj As Integer
-        Dim tst As String = ""
         Label3.Text = "Found:0"
 
         With hx
@@ -662,7 +658,6 @@ L0:
                         fnd = True
                         If b = scnt Then
                             li.EnsureVisible()
-                            jj = e
                         End If
 
                     End If
@@ -687,7 +682,6 @@ L0:
         Dim ml As Integer = mls
         Dim mp As Integer = mapp
 
-        Dim nm As Boolean = no_map
 
         Form2.ShowDialog()
         Button8.Enabled = shwtimer

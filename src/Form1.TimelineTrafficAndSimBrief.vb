@@ -91,7 +91,6 @@ Partial Public Class Form1
         Dim iul, ult, tr, jn As Integer
         Dim arr As String
         Dim d As String
-        Dim sr As Boolean
         Dim icon As String
         If radio <> "" Then
             Dim st() As String = Split(radio, vbCrLf)
@@ -147,7 +146,6 @@ Partial Public Class Form1
                 ' marks the user's own ones.
                 If .Items(iul).SubItems(0).Text = "" And arr <> "" Then
                     radio = .Items(iul).SubItems(1).Text
-                    radio = .Items(iul).SubItems(1).Text
                     If radio = "Me" Then
                         icon = "p"
                         If AtisList.Items(iul).SubItems(1).ForeColor = Color.Violet Then
@@ -164,12 +162,6 @@ Partial Public Class Form1
                         If call_sign = "" Then call_sign = parse_call(arr, 0)
                         ' LightGray text in column 6 selects the "ai" icon instead of "a".
                         If AtisList.Items(iul).SubItems(6).ForeColor = Color.LightGray Then icon = "ai"
-                        If InStr(arr, "vectors For") > 0 Then
-                            sr = True
-                        End If
-                        If InStr(arr, "descend ") > 0 Then
-                            sr = True
-                        End If
                     End If
 
                     If .Items(iul).SubItems.Count > 5 Then
@@ -353,7 +345,6 @@ eek:
 
         Dim icao, pth As String
         Dim arr() As String
-        Dim snk As Boolean
         Dim ll As Long
         Dim t As Integer
         get_lvcolumns(11)
@@ -369,7 +360,6 @@ eek:
         Else
             If aa = 0 Then
                 aa = 1
-                snk = True
             End If
         End If
         ' An origin request switches to live position data once curspd is over 180 or curalt is
@@ -492,7 +482,6 @@ eek:
             If e.Button = MouseButtons.Right Then Exit Sub
             If FlightsList.SelectedItems.Count > 0 Then
                 Dim item As ListViewItem = FlightsList.SelectedItems(0)
-                Dim itemText As String = item.Text
                 rw = item.Index
                 icao = FlightsList.Items(rw).SubItems(3).Text
                 ' "---" marks a row with no code, so no picture is looked up.
@@ -643,7 +632,7 @@ eek:
     Private Sub ListBox2_DoubleClick(sender As Object, e As EventArgs) Handles ListBox2.DoubleClick
         Dim psx As WebClient
         Dim idx As Integer
-        Dim path, fullpath, tt As String
+        Dim path, fullpath As String
 
         idx = ListBox2.SelectedIndex
         path = Application.StartupPath & "\simbrief\latest.xml"
@@ -655,7 +644,6 @@ eek:
         If pth_sim = "" Then Exit Sub
         psx = New WebClient()
         fullpath = pth_sim + ListBox2.Items(idx)
-        tt = "Text Files| *.txt"
 
         ' The extension is the text after the first dot, e.g. "plan.pdf" gives "pdf". A name with
         ' no dot yields the whole name.

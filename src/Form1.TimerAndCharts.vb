@@ -12,10 +12,6 @@ Partial Public Class Form1
 
 
     Private Sub Button8_Click(sender As Object, e As EventArgs) Handles Button8.Click
-        Dim ky As String = ""
-        Dim de_lay As Long = 1000
-        Dim dist As Double = 0
-        Dim Abort As Double = 0
         ' Any error moves on to the next statement, so later steps still run after a failed one.
         On Error GoTo eh
         copy_map()
@@ -48,20 +44,15 @@ eh:
         Resume Next
     End Sub
     Sub do_timer(aa As Integer)
-        Dim ky As String
-        Dim de_lay As Long = 1000
-        Dim dist As Double = 0
-        Dim Abort As Double = 0
         ' The button caption is the timer state, so these captions must match exactly.
         If Button8.Text = "Stop Timer" Then
             PictureBox10.Visible = False
-            ky = "Start Timer"
             Timer1.Stop()
             Timer1.Enabled = False
             busy = False
             ComboBox1.Enabled = True
             Button8.ForeColor = Color.Black
-            Button8.Text = ky
+            Button8.Text = "Start Timer"
         Else
             Dim ap As String = ""
             ap = ComboBox1.Text
@@ -92,9 +83,8 @@ eh:
                 Timer1.Enabled = True
                 Timer1.Start()
                 ComboBox1.Enabled = False
-                ky = "Stop Timer"
                 Button8.ForeColor = Color.Red
-                Button8.Text = ky
+                Button8.Text = "Stop Timer"
                 PictureBox10.Visible = True
                 busy = False
                 ProgressBar1.Value = 0
@@ -103,13 +93,11 @@ eh:
     End Sub
 
     Sub disable_timer()
-        Dim ky As String
-        ky = "Start Timer"
         Timer1.Stop()
         PictureBox10.Visible = False
         Timer1.Enabled = False
         ComboBox1.Enabled = True
-        Button8.Text = ky
+        Button8.Text = "Start Timer"
         Button8.ForeColor = Color.Black
     End Sub
 
@@ -308,7 +296,6 @@ eh:
         ' A replaced pen is disposed only after the next one is made, so the new pen never reuses
         ' its handle.
         Dim oldpen As Pen
-        Dim flinc As Integer
         Dim flval As Long
         Dim flevc As Integer
         Dim flnum As String
@@ -362,7 +349,6 @@ eh:
             lon1 = ln(1)
         Next
         plot_barchart()
-        flinc = UBound(wps)
         Dim wdth As Long = PictureBox2.Width - 60
         Dim wdth1 As Integer = PictureBox1.Width - 60
         ' totdist is a divisor below, so the profile is skipped when all points coincide or there

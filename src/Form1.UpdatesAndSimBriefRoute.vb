@@ -103,7 +103,6 @@ Partial Public Class Form1
 
         Dim objhttp As Object = CreateObject("Microsoft.XMLHTTP")
         SetCursorWait()
-        Dim xmlhttpo As Object = CreateObject("ADODB.Stream")
         Application.DoEvents()
         objhttp.Open("GET", url, False)
         Application.DoEvents()
@@ -130,8 +129,6 @@ Partial Public Class Form1
             End If
         Else
             If aa Then MsgBox("You have the latest version.")
-        End If
-        If Err.Number = 0 And objhttp.Status = 200 Then
         End If
         SetCursorDefault()
         Return lin
@@ -227,8 +224,6 @@ Partial Public Class Form1
         Dim sarr() As String
         Dim p, p2_2, pt As Long, s2 As String
 
-        Dim ff As String = Today
-        ff = Replace(ff, "/", "-")
 
 
         Dim vn As String
@@ -251,7 +246,6 @@ Partial Public Class Form1
         Dim objhttp As Object = CreateObject("Microsoft.XMLHTTP")
         SetCursorWait()
 
-        Dim xmlhttpo As Object = CreateObject("ADODB.Stream")
         Application.DoEvents()
         objhttp.Open("GET", url, False)
         Application.DoEvents()
@@ -291,8 +285,6 @@ Partial Public Class Form1
 
         End If
 
-        If Err.Number = 0 And objhttp.Status = 200 Then
-        End If
 
 
         vn = ""
@@ -323,7 +315,6 @@ Partial Public Class Form1
         End If
         sarr(1) = sarr(1).Substring(0, pt - 1)
 
-        xmlhttpo = Nothing
         sarr = Split(reso, "<ident>")
         WaypointSymbol = ""
         For p = 1 To UBound(sarr)

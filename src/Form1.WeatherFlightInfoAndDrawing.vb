@@ -343,7 +343,6 @@ err11:
         Dim g As Graphics = Graphics.FromImage(SecondaryChartBitmap)
         SetCursorWait()
         has_map = False
-        Dim i As Integer = 0
         ' From here, any error disables the timer and jumps to cont1, which hides the overlay and
         ' restores the cursor.
         On Error GoTo err11

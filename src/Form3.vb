@@ -5,9 +5,8 @@
 Public Class Form3
     Private Sub Button6_Click(sender As Object, e As EventArgs) Handles Button6.Click
         Dim commandLine As String = gsxpth & "\" & Form1.ListBox1.SelectedItem.ToString
-        Dim processId As Long
         ' The quotes keep a path with spaces as one Notepad argument.
-        processId = Shell("NOTEPAD.EXE """ & commandLine & """", AppWinStyle.NormalFocus)
+        Shell("NOTEPAD.EXE """ & commandLine & """", AppWinStyle.NormalFocus)
     End Sub
 
     ''' <summary>
