@@ -1,14 +1,14 @@
 ''' <summary>
-''' Start, scan, open, recent files, timer, save, error reports and Options (jobs 1-5, 7-9), with the
+''' Start, scan, open, recent files, timer, save, error reports and Options, with the
 ''' settings file, recent-list, issues, import and error-report rules they rest on.
 ''' </summary>
 Public Class FileTests
     Implements IDisposable
 
     Private ReadOnly dat As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "AppData/Roaming/altelin/BLS/taltarex.dat")
-    Private ReadOnly flight As String = Path.Combine(Data, "a-flight.log")
-    Private ReadOnly crash As String = Path.Combine(Data, "a-crash.log")
-    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath, "a-" & Guid.NewGuid.ToString("N"))
+    Private ReadOnly flight As String = Path.Combine(Data, "arrival-taxi.log")
+    Private ReadOnly crash As String = Path.Combine(Data, "crash.log")
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath, "files-" & Guid.NewGuid.ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(dir)
@@ -39,7 +39,7 @@ Public Class FileTests
     End Function
 
     <Fact>
-    Public Sub Job1_StartsWithAndWithoutSettings()
+    Public Sub StartsWithAndWithoutSettings()
         Dim f As Form1 = Start()
         Assert.True(f.Visible)
         Assert.Equal("File", f.MenuStrip1.Items(0).Text)
@@ -51,7 +51,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job2_ScanPlayerLogFillsTheTabs()
+    Public Sub ScanPlayerLogFillsTheTabs()
         Dim f As Form1 = Start(Settings(1, flight))
         f.Button1.PerformClick()
         Assert.Equal(4, f.AtisList.Items.Count)
@@ -63,7 +63,7 @@ Public Class FileTests
         Assert.Equal("KL1234", f.AllFlightsList.Items(0).SubItems(1).Text)
         Assert.True(f.GMapControl1.Overlays.Count > 0)
         ' A log's CPDLC messages; Scan after another flight's log lists the rows of a fresh scan (ATC and route).
-        f = Start(Settings(1, Path.Combine(Data, "a-klm.log"), 2, flight))
+        f = Start(Settings(1, Path.Combine(Data, "klm.log"), 2, flight))
         f.Button1.PerformClick()
         Assert.Equal(" CLIMB TO FL200, WILCO", Rows(f.ItemListView, 2))
         Dim fresh As String = Rows(f.AtisList, -1), route As String = Rows(f.RouteList, -1)
@@ -75,7 +75,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job3_PreviousLogOpenLogAndArchivedLog()
+    Public Sub PreviousLogOpenLogAndArchivedLog()
         File.Copy(flight, Tmp("player-prev.log"))
         Dim f As Form1 = Start(Settings(1, Tmp("player.log")))
         f.ToolStripMenuItem17.PerformClick()
@@ -100,7 +100,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job4_RecentEntryOpensAndComesFirst_ClearAllEmpties()
+    Public Sub RecentEntryOpensAndComesFirst_ClearAllEmpties()
         Dim f As Form1 = Start(Settings(2, flight, 3, crash))
         f.Men2ToolStripMenuItem.PerformClick()
         Assert.Contains("hold short", Rows(f.AtisList, 6))
@@ -110,7 +110,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job5_TimerRereadsTheLogUntilStopped()
+    Public Sub TimerRereadsTheLogUntilStopped()
         Dim log As String = Tmp("player.log")
         File.Copy(flight, log)
         ' A first start without settings leaves the timer off until Options allows it.
@@ -136,7 +136,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job7_SaveCopyArchiveExportAndAddOnLog()
+    Public Sub SaveCopyArchiveExportAndAddOnLog()
         Dim log As String = Tmp("player.log")
         File.Copy(flight, log)
         File.WriteAllText(Tmp("BeyondATC.log"), "add-on log")
@@ -162,7 +162,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job8_CrashReportMenusWriteTextFiles()
+    Public Sub CrashReportMenusWriteTextFiles()
         Dim f As Form1 = Start(Settings())
         f.parse_log(crash, 0)
         File.Delete(Sys("currentlog_error.txt"))
@@ -179,7 +179,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Job9_OptionsOkStoresAndSurvivesRestart_CancelLeaves()
+    Public Sub OptionsOkStoresAndSurvivesRestart_CancelLeaves()
         Dim f As Form1 = Start(Settings(1, flight))
         Dim shown As String = ""
         OnForm("Form2", Sub(fm)
@@ -220,7 +220,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Rule_RecentOrder_NewFirstRepeatsDroppedBlanksLast_KeptOverRestart()
+    Public Sub RecentOrder_NewFirstRepeatsDroppedBlanksLast_KeptOverRestart()
         Dim f As Form1 = Start(Settings(2, "a.log", 5, "b.log", 6, "a.log", 7, "c.log"))
         Assert.Equal("a.log|b.log|c.log|||||", Menus(f))
         For Each p In {"d", "d", "e", "f", "g", "h", "b"}
@@ -239,7 +239,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Rule_SettingsWrittenOnCloseAreThoseReadAtStart()
+    Public Sub SettingsWrittenOnCloseAreThoseReadAtStart()
         Dim s As String = Settings(1, "/p/player.log", 2, "/l/a.log", 3, "/l/b.log", 10, 1000, 11, 700, 12, 0, 13, "EHAM", 14, 3, 15, "pilot2",
                                17, 1, 18, 4, 19, "/t/traffic.log", 21, -1, 22, -1, 25, -1, 26, "EBBR", 27, -1, 28, 12, 29, -1, 30, 1,
                                31, "/arch", 32, 5, 33, -1, 34, "/gsx")
@@ -253,7 +253,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Rule_IssuesListOrangeAndOrangeRedRowsWithTime()
+    Public Sub IssuesListOrangeAndOrangeRedRowsWithTime()
         Dim f As Form1 = Start(Settings())
         f.parse_log(flight, 0)
         Assert.Equal("10:00:00  Speedbird 123, radar contact, say again your request." & vbCrLf &
@@ -261,8 +261,8 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Rule_RecentEntryWithoutLogIsImportedAsList()
-        Dim f As Form1 = Start(Settings(2, Path.Combine(Data, "a-list.txt")))
+    Public Sub RecentEntryWithoutLogIsImportedAsList()
+        Dim f As Form1 = Start(Settings(2, Path.Combine(Data, "taxi-list.txt")))
         f.Men1ToolStripMenuItem.PerformClick()
         ' A blank line adds no row; after the welcome row a taxi route goes to the arrival box.
         Assert.Equal("Speedbird 123, climb FL050,Say again,Wilco,Stop immediately,Welcome to Amsterdam, Speedbird 123,taxi via A5 to gate D4", Rows(f.AtisList, 4))
@@ -275,7 +275,7 @@ Public Class FileTests
     End Sub
 
     <Fact>
-    Public Sub Rule_ErrorReportExcerptAndAllErrorLines()
+    Public Sub ErrorReportExcerptAndAllErrorLines()
         Dim f As Form1 = Start(Settings())
         f.get_errors(crash, 0)
         Assert.Equal("1)  say hold short" & vbCrLf & "error dialog: speech service stopped" & vbCrLf &

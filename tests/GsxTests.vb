@@ -2,7 +2,7 @@ Public Class GsxTests
 
     <Fact>
     Public Sub GsxTabFromLogLines()
-        Dim f As Form1 = Start(Settings(1, Path.Combine(Data, "c-gsx.log"), 14, 12))
+        Dim f As Form1 = Start(Settings(1, Path.Combine(Data, "gsx.log"), 14, 12))
         f.Button1.PerformClick()
         ' "|" is a line break, "~" a tab: time prefixes, ** executed flows **, gate details, a repeat dropped, menu options from 0.
         Assert.Equal(("|  lat: 51.4700||~ Requesting services at gate B 32||~**  Execute Gate Assignment Flow for gate: B 32 **||" &
@@ -31,7 +31,7 @@ Public Class GsxTests
 
     <Fact>
     Public Sub ProfilesParkingSpotsAndSpotDialog()
-        Dim f As Form1 = Start(Settings(34, Path.Combine(Data, "c-gsx")))
+        Dim f As Form1 = Start(Settings(34, Path.Combine(Data, "gsx")))
         f.TabControl1.SelectedIndex = 12
         Assert.Equal({"EGLL-lhr.ini"}, f.ListBox1.Items.Cast(Of String))
         f.ListBox1.SelectedIndex = 0
@@ -67,7 +67,7 @@ Public Class GsxTests
         Assert.Equal("info=[C1" & vbCrLf, text)
         Raise(f.ListBox1, "OnMouseDoubleClick", Mouse(2, 2))
         ' Both the dialog's Open Config File and the double-click open the profile in Notepad.
-        Dim want = "NOTEPAD.EXE " & Path.Combine(Data, "c-gsx") & "\EGLL-lhr.ini"
+        Dim want = "NOTEPAD.EXE " & Path.Combine(Data, "gsx") & "\EGLL-lhr.ini"
         For i = 1 To 50
             If File.ReadAllLines(opened).Length = 2 Then Exit For
             Threading.Thread.Sleep(100)

@@ -1,7 +1,7 @@
 Imports GMap.NET.WindowsForms
 
 Public Class MapTests
-    Inherits BTestBase
+    Inherits LogTestBase
 
     Shared Function Track(f As Form1) As List(Of GMapRoute)
         Return f.GMapControl1.Overlays(0).Routes.Where(Function(r) r.Name = "track").ToList
@@ -26,7 +26,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub TrackColouredByAltitudeOrSpeedWithLegend()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         Dim t As List(Of GMapRoute) = Track(f)
         Assert.Equal(7, t.Count) ' from the log's first position
         Assert.Equal({51.47, -0.4543, 51.465, -0.49}, {t(0).Points(0).Lat, t(0).Points(0).Lng, t(0).Points(1).Lat, t(0).Points(1).Lng})
@@ -43,7 +43,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub MarkerClickLabelsAndSelectedRow()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         ShowTab(f, 11)
         f.GMapControl1.Refresh()
         Dim m As GMapMarker = f.GMapControl1.Overlays(0).Markers.Single(Function(k) CStr(k.Tag) = "Speedbird 123, descend to FL100.")
@@ -62,7 +62,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub MousePositionStyleRangeCircleAndDeparture()
-        Dim f As Form1 = Scan("b-flight.log", 28, 10)
+        Dim f As Form1 = Scan("speech.log", 28, 10)
         ShowTab(f, 11)
         Dim g As GMapControl = f.GMapControl1
         Raise(g, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, g.Width \ 2, g.Height \ 2, 0))
@@ -90,7 +90,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub SimBriefRouteAndAlternate()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         Dim sb As Func(Of IEnumerable(Of GMapRoute)) = Function() f.GMapControl1.Overlays(0).Routes.Where(Function(r) r.Name = "simbrief")
         Assert.Empty(sb())
         f.CheckBox4.Checked = True
@@ -105,7 +105,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub ChartsDrawnInEachModeAndProfileOpensMap()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         For Each pb As PictureBox In {f.PictureBox2, f.PictureBox1, f.PictureBox3}
             Assert.InRange(Ink(pb), 500, Integer.MaxValue)
         Next
@@ -128,7 +128,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub LiveriesAndFlightsSortByColumnClick()
-        Dim f As Form1 = Scan("b-flight.log", 24, -1)
+        Dim f As Form1 = Scan("speech.log", 24, -1)
         Dim col As Func(Of ListView, Integer, String()) = Function(lv, i) lv.Items.Cast(Of ListViewItem).Select(Function(r) r.SubItems(i).Text).ToArray
         Assert.Equal({"B738", "A320", "A20N"}, col(f.AllFlightsList, 0))
         ' The map tab's count is a link to the list.
@@ -150,7 +150,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub CopyPutsSelectedRowsOfClickedList()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         f.AtisList.Items(2).Selected = True
         f.ContactList.Items(1).Selected = True
         For Each lv As ListView In {f.ContactList, f.AtisList}
@@ -164,7 +164,7 @@ Public Class MapTests
 
     <Fact>
     Public Sub PrintPutsAtcRowsOnPage()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         Dim closer As New Timer With {.Interval = 200} ' closes the Print dialog
         AddHandler closer.Tick, Sub() Application.OpenForms.Cast(Of Form).Where(Function(d) d IsNot f).ToList.ForEach(Sub(d) d.Close())
         closer.Start()
@@ -190,7 +190,7 @@ Public Class MapTests
     <Fact>
     Public Sub DroppedFileGoesToItsProgram()
         Dim f As Form1 = Start()
-        Dim file As String = Path.Combine(Data, "b-list.txt")
+        Dim file As String = Path.Combine(Data, "runway-list.txt")
         Dim e As New DragEventArgs(New DataObject(DataFormats.FileDrop, {file}), 0, 10, 10, DragDropEffects.All, DragDropEffects.None)
         Raise(f.GMapControl1, "OnDragEnter", e)
         Assert.Equal(DragDropEffects.Copy, e.Effect)

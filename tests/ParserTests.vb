@@ -1,5 +1,5 @@
 ''' <summary>Scans a log of tests/data through Button1 and reaches what only the form's events or fields show.</summary>
-Public MustInherit Class BTestBase
+Public MustInherit Class LogTestBase
     Shared Function Scan(log As String, ParamArray kv() As Object) As Form1
         Dim f As Form1 = Start(Settings({1, Path.Combine(Data, log)}.Concat(kv).ToArray))
         f.Button1.PerformClick()
@@ -13,11 +13,11 @@ Public MustInherit Class BTestBase
 End Class
 
 Public Class ParserTests
-    Inherits BTestBase
+    Inherits LogTestBase
 
     <Fact>
     Public Sub RowsGetSpeakerColumnsAndColours()
-        Dim r As ListView.ListViewItemCollection = Scan("b-flight.log").AtisList.Items
+        Dim r As ListView.ListViewItemCollection = Scan("speech.log").AtisList.Items
         ' ATC instruction: ATC in yellow, time/alt/speed from the position line before it.
         Assert.Equal({"ATC", "10:00:00", "80", "0"}, {r(0).SubItems(1).Text, r(0).SubItems(3).Text, r(0).SubItems(4).Text, r(0).SubItems(5).Text})
         Assert.Equal(Color.Yellow, r(0).SubItems(6).ForeColor)
@@ -39,7 +39,7 @@ Public Class ParserTests
 
     <Fact>
     Public Sub RouteRecordsHoldPositionLevelSpeedTimeAndInstruction()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         Assert.Equal("51.4700,-0.4543,80,0#51.4650,-0.4900,2500,180#51.5000,-0.3000,6000,250#51.8000,0.3000,25000,420#52.1000,3.2000,25000,430#52.2000,4.0000,10000,280#52.2800,4.6000,3000,180#52.3000,4.7000,0,20#", Fld(f, "whbat"))
         Dim w() As String = Split(Fld(f, "wpbat"), "#")
         Assert.Equal(9, w.Length)
@@ -48,7 +48,7 @@ Public Class ParserTests
         Assert.StartsWith("104500", r(4))
         Assert.Equal("Speedbird 123, descend to FL100.", Trim(r(5)))
         ' The "[time" layout, without "lat" labels, gives its records with no message box.
-        f = Scan("b-time.log")
+        f = Scan("time.log")
         Assert.Equal(" 51.4700,  -0.4543,  80,0# 51.5500,  -0.2000,  10000,290#", Fld(f, "whbat"))
         Assert.Empty(Messages)
     End Sub
@@ -57,7 +57,7 @@ Public Class ParserTests
     Public Sub InputAndAiLinesAndAtisWithTwoSpaces()
         ' An "input:" line keeps its whole text, an AI-processed line opens no message box, and an
         ' ATIS "information" followed by two spaces is shown whole (its empty letter is not searched).
-        Dim f As Form1 = Scan("b-input.log")
+        Dim f As Form1 = Scan("input.log")
         Assert.Equal(" Request departure, Speedbird 123", f.AtisList.Items(1).SubItems(6).Text)
         Assert.Empty(Messages)
         Dim upd = "updated Heathrow information  Alpha. Runway 27R in use."
@@ -97,7 +97,7 @@ Public Class ParserTests
 
     <Fact>
     Public Sub SearchCountsMatchesOnEachListAndClearResets()
-        Dim f As Form1 = Scan("b-flight.log")
+        Dim f As Form1 = Scan("speech.log")
         f.TextBox2.Text = "Speedbird 123."
         For Each t In {New With {.Tab = 1, .Lv = f.AtisList, .Col = 6}, New With {.Tab = 2, .Lv = f.TimeLineList, .Col = 2}, New With {.Tab = 3, .Lv = f.RouteList, .Col = 4}}
             ShowTab(f, t.Tab)
@@ -125,7 +125,7 @@ Public Class ParserTests
     <Fact>
     Public Sub AirportClickFiltersContacts()
         Dim f As Form1 = Start()
-        f.import_csv(Path.Combine(Data, "b-list.txt"))
+        f.import_csv(Path.Combine(Data, "runway-list.txt"))
         Assert.Equal({"EGLL", "EHAM"}, f.ListBox4.Items.Cast(Of String).ToArray)
         f.ListBox4.SelectedIndex = 0
         Raise(f.ListBox4, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0))

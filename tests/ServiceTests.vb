@@ -195,7 +195,7 @@ Public Class ServiceTests
 
     <Fact>
     Public Sub TrafficFilter()
-        Dim feed = File.ReadAllText(Path.Combine(Data, "c-feed.json"))
+        Dim feed = File.ReadAllText(Path.Combine(Data, "feed.json"))
         Dim f As Form1 = Start(Settings())
         ' Light types, P types, gliders, A1 types and records without a flight are left out.
         f.add_flight_rows(feed, "LHR")
@@ -213,7 +213,7 @@ Public Class ServiceTests
         Assert.Equal("NO LIVE TRAFFIC", Rows(f.FlightsList, 8))
 
         ' En route (the flight is cruising): only aircraft above 1000 ft.
-        f = Start(Settings(1, Path.Combine(Data, "c-cruise.log")))
+        f = Start(Settings(1, Path.Combine(Data, "cruise.log")))
         f.Button1.PerformClick()
         f.add_flight_rows(feed, "")
         Assert.Equal("LH905,FR1234", Rows(f.FlightsList, 6))
