@@ -52,7 +52,7 @@ Partial Public Class Form1
 
         s1 = _logData
 
-        If _newFlight = -1 And curspd > 100 Then enroute = -1
+        If _newFlight = True And curspd > 100 Then enroute = -1
 
         If curspd > 100 Then enroute = -1
 
@@ -813,7 +813,7 @@ err:
         Dim yy As Integer
         ' After a search, column 6 (the searched text) gets its background reset, and its text
         ' colour is copied from column 1.
-        If _searchActive = -1 Then
+        If _searchActive = True Then
             AtisList.SelectedItems.Clear()
             _searchActive = False
 

@@ -375,7 +375,7 @@ eek:
                 If plat = 0 Or plon = 0 Then
                     arr = Split(Replace(Label7.Text, ":", ": "), " ")
                 Else
-                    If CheckBox9.Checked = 0 Then
+                    If CheckBox9.Checked = False Then
                         Exit Sub
                     Else
                         get_current_traffic(1)
@@ -395,7 +395,7 @@ eek:
                 If plat = 0 Or plon = 0 Then
                     arr = Split(Replace(Label6.Text, ":", ": "), " ")
                 Else
-                    If CheckBox9.Checked = 0 Then
+                    If CheckBox9.Checked = False Then
                         Exit Sub
                     Else
                         get_current_traffic(1)
