@@ -268,12 +268,12 @@ err0:
         Return nocoms(newLat) & "," & nocoms(newLon)
     End Function
     Private Sub Button22_Click(sender As Object, e As EventArgs) Handles Button22.Click
-        _searchPending = 1
+        _searchStart = 1
         srch_simbr("[ATC F", False)
     End Sub
 
     Private Sub TextBox8_TextChanged(sender As Object, e As EventArgs) Handles TextBox8.TextChanged
-        _searchPending = 1
+        _searchStart = 1
     End Sub
 
     Private Sub PlayerLogToolStripMenuItem_Click(sender As Object, e As EventArgs)

@@ -417,7 +417,7 @@ L2:
         If get_latest_simbrief() = True Then
             ' Plotting needs both the waypoint symbol and wpbat; CheckBox4 is ticked before the
             ' plot.
-            If WaypointSymbol = "" Or wpbat = "" Then Exit Sub
+            If SimBriefWaypoints = "" Or wpbat = "" Then Exit Sub
             CheckBox4.Checked = True
             plot_map(True)
         End If

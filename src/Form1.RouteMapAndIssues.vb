@@ -47,7 +47,7 @@ Partial Public Class Form1
             End If
             If CheckBox3.Checked Then PlotText(GMapControl1, p.Lat, p.Lng, f(2), 1)
         Next
-        If CheckBox4.Checked Then plot_fixes(WaypointSymbol, Color.Magenta, 2)
+        If CheckBox4.Checked Then plot_fixes(SimBriefWaypoints, Color.Magenta, 2)
         If CheckBox6.Checked Then plot_fixes(symalt, Color.DarkOrange, 3)
         If CheckBox11.Checked Then plot_10mcircle()
         plot_planes(plang)
@@ -161,19 +161,19 @@ L0:
     End Function
 
     ''' <summary>
-    ''' Finds ss in the SimBrief plan text from _searchPending on, selects it and moves past it, so
+    ''' Finds ss in the SimBrief plan text from _searchStart on, selects it and moves past it, so
     ''' the next call finds the next one; after the last it starts again at the top.
     ''' </summary>
     Sub srch_simbr(ByVal ss As String, ByVal ic As Boolean)
         Dim t As String = TextBox7.Text
         If ic Then t = LCase(t)
-        If _searchPending < 1 Then _searchPending = 1
-        Dim j As Integer = InStr(CInt(_searchPending), t, ss)
+        If _searchStart < 1 Then _searchStart = 1
+        Dim j As Integer = InStr(CInt(_searchStart), t, ss)
         If j = 0 Then j = InStr(t, ss)
         If j = 0 Then Exit Sub
         TextBox7.SelectionStart = j - 1
         TextBox7.SelectionLength = Len(ss)
         TextBox7.ScrollToCaret()
-        _searchPending = j + Len(ss)
+        _searchStart = j + Len(ss)
     End Sub
 End Class

@@ -591,7 +591,7 @@ eh:
                 If get_latest_simbrief() = False Then Exit Sub
                 ' If no SimBrief waypoint data arrived, the box is unchecked instead of drawing
                 ' without it.
-                If WaypointSymbol = "" Then
+                If SimBriefWaypoints = "" Then
                     CheckBox4.Checked = False
                     Exit Sub
                 End If

@@ -316,7 +316,7 @@ Partial Public Class Form1
         sarr(1) = sarr(1).Substring(0, pt - 1)
 
         sarr = Split(reso, "<ident>")
-        WaypointSymbol = ""
+        SimBriefWaypoints = ""
         For p = 1 To UBound(sarr)
             lin = get_wrd(sarr(p), "is_sid_star")
             pt = InStr(sarr(p), "</iden")
@@ -333,16 +333,16 @@ Partial Public Class Form1
 
             ' Each route waypoint becomes "#name,lat,long,alt,fuel,". "@" marks an airport and "+"
             ' a SID/STAR point.
-            WaypointSymbol = WaypointSymbol + "#" & nocoms(vn) + ","
+            SimBriefWaypoints = SimBriefWaypoints + "#" & nocoms(vn) + ","
 
             vn = get_wrd(sarr(p), "pos_lat")
-            WaypointSymbol = WaypointSymbol + nocoms(vn) + ","
+            SimBriefWaypoints = SimBriefWaypoints + nocoms(vn) + ","
             vn = get_wrd(sarr(p), "pos_long")
-            WaypointSymbol = WaypointSymbol + nocoms(vn) + ","
+            SimBriefWaypoints = SimBriefWaypoints + nocoms(vn) + ","
             vn = get_wrd(sarr(p), "altitude_feet")
-            WaypointSymbol = WaypointSymbol + nocoms(vn) + ","
+            SimBriefWaypoints = SimBriefWaypoints + nocoms(vn) + ","
             vn = get_wrd(sarr(p), "fuel_plan_onboard")
-            WaypointSymbol = WaypointSymbol + nocoms(vn) + ","
+            SimBriefWaypoints = SimBriefWaypoints + nocoms(vn) + ","
 
         Next
         symalt = ""
@@ -377,7 +377,7 @@ Partial Public Class Form1
         SetCursorDefault()
         url = Application.StartupPath + "\simbrief\simbrief.txt"
         ' Only the main route goes to simbrief.txt; symalt stays in memory.
-        savetext(url, WaypointSymbol)
+        savetext(url, SimBriefWaypoints)
         sarr = Split(reso, "<link>")
         ListBox2.Items.Clear()
         get_latest_simbrief = True

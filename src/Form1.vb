@@ -49,7 +49,7 @@ Partial Public Class Form1
     Dim ap_latlon As String
     Dim start24, parking As String
     Dim yatc, xatc As Single
-    Dim WaypointSymbol As String
+    Dim SimBriefWaypoints As String
     Dim logdat As String
     Dim backspaced As Boolean
     ''' <summary>
@@ -120,7 +120,7 @@ Partial Public Class Form1
     Dim bmp As System.Drawing.Bitmap
     Dim PhotoThumbnailBitmap As System.Drawing.Bitmap
     Dim exp As Boolean
-    Dim _searchPending As Long
+    Dim _searchStart As Long
     ''' <summary>
     ''' Single, unlike the Integer _runwayHeading, so this one keeps the fractional part of a
     ''' heading.
