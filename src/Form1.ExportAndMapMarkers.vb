@@ -203,7 +203,7 @@ Partial Public Class Form1
     End Sub
     Private Sub AtisList_MouseClick(sender As Object, e As MouseEventArgs) Handles AtisList.MouseClick
 
-        'Selected item from ListView1 (ATC)
+        'Selected item from AtisList (ATC)
 
         Dim l1 As Integer
 
