@@ -242,12 +242,7 @@ ex1:
                 ' Later tests overwrite earlier ones, so the last matching rule picks the icon
                 ' file; 10 means no rule matched yet.
                 ia1 = 10
-                If InStr(d1(6), "A38") > 0 Then ia1 = 3
                 If d1(6).Contains("A38") Then ia1 = 3
-                If d1(6).Contains("B77") Or d1(6).Contains("B78") Or d1(6).Contains("B76") Or d1(6).Contains("B75") Then ia1 = 2
-                If d1(6).Contains("A33") Or d1(6).Contains("A35") Then ia1 = 2
-                If d1(6).Contains("AT") Or d1(6).Contains("DH") Or d1(6).StartsWith("F") Then ia1 = 1
-                If d1(6).Contains("CR") Or d1(6).Contains("E14") Then ia1 = 4
                 If d1(6).Contains("B77") Or d1(6).Contains("B78") Or d1(6).Contains("B76") Or d1(6).Contains("B75") Then ia1 = 2
                 If d1(6).Contains("A33") Or d1(6).Contains("A35") Then ia1 = 2
                 If d1(6).Contains("AT") Or d1(6).Contains("DH") Or d1(6).StartsWith("F") Then ia1 = 1

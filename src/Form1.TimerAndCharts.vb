@@ -416,8 +416,6 @@ eh:
                             End If
                         ElseIf flevc > 1000 Then
                             linepen = New Pen(Brushes.Yellow, linewidth2)
-                        ElseIf flevc > 1000 Then
-                            linepen = New Pen(Brushes.Yellow, linewidth2)
                         ElseIf flevc > 10 Then
                             linepen = New Pen(Brushes.White, linewidth2)
                         Else
