@@ -431,10 +431,6 @@ L0:
                 .Height = TabControl1.Height - .Top - 40
                 .Width = TabControl1.Width - .Left - 20
             End With
-            With GsxRichTextBox
-                .Height = TabControl1.Height - .Top - 40
-                .Width = TabControl1.Width - .Left - 20
-            End With
 
             With RichTextOutput
                 .Height = TabControl1.Height - .Top - 60
